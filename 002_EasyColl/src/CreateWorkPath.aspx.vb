@@ -1,0 +1,207 @@
+Imports System.Data.OleDb
+Imports System.Web.UI.WebControls
+
+Public Class CreateWorkPath
+    Inherits System.Web.UI.Page
+    Protected WithEvents cmbPriority As System.Web.UI.WebControls.DropDownList
+    Protected WithEvents cmbDay As System.Web.UI.WebControls.DropDownList
+    Protected WithEvents cmbMonth As System.Web.UI.WebControls.DropDownList
+    Protected WithEvents cmbYear As System.Web.UI.WebControls.DropDownList
+    Protected WithEvents Form1 As System.Web.UI.HtmlControls.HtmlForm
+    Protected WithEvents lblmsg As System.Web.UI.WebControls.Label
+    Protected WithEvents chkflow As System.Web.UI.WebControls.CheckBox
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+    Protected WithEvents lstAllUsers As System.Web.UI.WebControls.ListBox
+    Protected WithEvents lstSelUsers As System.Web.UI.WebControls.ListBox
+    Protected WithEvents btnAdd As System.Web.UI.WebControls.Button
+    Protected WithEvents btnRem As System.Web.UI.WebControls.Button
+    Protected WithEvents btnSave As System.Web.UI.WebControls.Button
+    Protected WithEvents txtDesc As System.Web.UI.WebControls.TextBox
+
+    Private designerPlaceholderDeclaration As System.Object
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Private m_intFileID As Integer
+    Private m_intVer As Integer
+    Private m_intWorkspace As Integer
+    Private m_intUserID As Integer
+    Private objda As DataAccess
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        m_intFileID = CInt(Request.QueryString("FileID"))
+        m_intVer = CInt(Request.QueryString("Ver"))
+        m_intWorkspace = CInt(Session("WSID"))
+        m_intUserID = CInt(Session("UserID"))
+        If Not IsPostBack Then
+            Me.fillDatePicker()
+            FillAllUsers()
+        End If
+    End Sub
+
+    Private Sub fillDatePicker()
+        Dim lpLmnt As Integer
+        For lpLmnt = 1 To 31
+            If Len(lpLmnt.ToString) < 2 Then
+                cmbDay.Items.Add(New ListItem("0" & lpLmnt, "0" & lpLmnt))
+            Else
+                cmbDay.Items.Add(New ListItem(lpLmnt, lpLmnt))
+            End If
+        Next
+        For lpLmnt = 1 To 12
+            If Len(lpLmnt.ToString) < 2 Then
+                cmbMonth.Items.Add(New ListItem("0" & lpLmnt, "0" & lpLmnt))
+            Else
+                cmbMonth.Items.Add(New ListItem(lpLmnt, lpLmnt))
+            End If
+        Next
+        For lpLmnt = 2005 To 2020
+            cmbYear.Items.Add(New ListItem(lpLmnt, lpLmnt))
+        Next
+        Dim lpLmnt1 As Integer
+        For lpLmnt1 = 0 To cmbDay.Items.Count - 1
+            If Now.Day = CDbl(cmbDay.Items(lpLmnt1).Value) Then
+                cmbDay.Items(lpLmnt1).Selected = True
+            End If
+        Next
+        For lpLmnt1 = 0 To cmbMonth.Items.Count - 1
+            If Now.Month = CDbl(cmbMonth.Items(lpLmnt1).Value) Then
+                cmbMonth.Items(lpLmnt1).Selected = True
+            End If
+        Next
+        For lpLmnt1 = 0 To cmbYear.Items.Count - 1
+            If Now.Year = CDbl(cmbYear.Items(lpLmnt1).Value) Then
+                cmbYear.Items(lpLmnt1).Selected = True
+            End If
+        Next
+    End Sub
+
+    Private Function GetDatePickerVal() As Integer
+        Return CInt(cmbYear.SelectedValue & cmbMonth.SelectedValue & cmbDay.SelectedValue)
+    End Function
+
+    Private Sub FillAllUsers()
+        Dim objRdr As OleDbDataReader
+        Dim strquery As String
+        strquery = "select rid,cfirstname,clastname from users where cworkspaces like '%" & CStr(m_intWorkspace) & "%' and not cemail = 'admin'"
+        objda = New DataAccess
+        Try
+            objRdr = objda.GetDataReader(strquery)
+            lstAllUsers.Items.Clear()
+            While objRdr.Read
+                lstAllUsers.Items.Add(New ListItem(objRdr.Item("cfirstname") & " " & objRdr.Item("clastname"), CStr(objRdr.Item("rid"))))
+            End While
+        Catch objE As Exception
+            LogError(objE)
+        Finally
+            objRdr.Close()
+            objda = Nothing
+        End Try
+    End Sub
+
+    Private Sub btnAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAdd.Click
+        FillSelectedUsers(lstAllUsers.SelectedValue)
+    End Sub
+
+    Private Sub FillSelectedUsers(ByVal strSelected As String)
+        Dim objRdr As OleDbDataReader
+        Dim strquery As String
+        objda = New DataAccess
+        Try
+            strquery = "select rid,cfirstname,clastname from users where rid in (" & ToIdList(strSelected) & ")"
+            objRdr = objda.GetDataReader(strquery)
+            While objRdr.Read
+                lstSelUsers.Items.Add(New ListItem(objRdr.Item("cfirstname") & " " & objRdr.Item("clastname"), CStr(objRdr.Item("rid"))))
+            End While
+        Catch objE As Exception
+            LogError(objE)
+        Finally
+            If Not objRdr Is Nothing Then objRdr.Close()
+            objda = Nothing
+        End Try
+    End Sub
+
+    Private Sub SaveWorkPath(ByVal strSelected As String)
+        objda = New DataAccess
+        Dim strquery As String
+        Dim intAssignee As Integer = 0
+        Dim strAction As String
+        If chkflow.Checked Then
+            strAction = "wf"
+        Else
+            strAction = "wt"
+        End If
+
+        If m_intVer = 0 Then
+            m_intVer = objda.ExecuteScaler("select max(iVer) from FileHistory where kfiles=" & CStr(m_intFileID))
+        End If
+
+        Try
+            strSelected = ToIdList(strSelected)
+            Dim arrUsers As Array = strSelected.Split(",")
+            strquery = "Insert into WorkFlow (kfile,iVer,cDesc,kstatus,cUsers,kNextAssignee,bViewOnly,iDueDate,cPriority,ctype) values (" & CStr(m_intFileID) & "," & CStr(m_intVer) & ",'" & Replace(txtDesc.Text, "'", "''") & "'," & CStr(4) & ",'" & strSelected & "'," & arrUsers(0) & "," & intAssignee & "," & GetDatePickerVal() & ",'" & Replace(cmbPriority.SelectedValue, "'", "''") & "','" & strAction & "' )"
+            objda.ExecuteQuery(strquery)
+            Dim intkWorkFlow As Integer = objda.ExecuteScaler("Select max(rid) from WorkFlow")
+            SaveWorkPathHistory(intkWorkFlow)
+        Catch objE As Exception
+            LogError(objE)
+        Finally
+            objda = Nothing
+        End Try
+    End Sub
+
+    Private Function ToIdList(ByVal strIds As String) As String
+        Dim arrIds() As String = strIds.Split(","c)
+        Dim lpLmnt As Integer
+        For lpLmnt = 0 To arrIds.Length - 1
+            arrIds(lpLmnt) = CStr(CInt(arrIds(lpLmnt)))
+        Next
+        Return String.Join(",", arrIds)
+    End Function
+
+    Private Sub SaveWorkPathHistory(ByVal intkWorkFlow As Integer)
+        objda = New DataAccess
+        Dim strquery As String
+        Try
+            strquery = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & CStr(intkWorkFlow) & "," & CStr(m_intWorkspace) & "," & CStr(m_intUserID) & ",10,''," & GetNumDate() & "," & GetNumTime() & ")"
+            objda.ExecuteQuery(strquery)
+        Catch objE As Exception
+            LogError(objE)
+        Finally
+            objda = Nothing
+        End Try
+    End Sub
+
+    Private Sub btnRem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRem.Click
+        lstSelUsers.Items.Remove(lstSelUsers.SelectedItem)
+    End Sub
+
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
+        Dim lpLmnt As Integer
+        Dim strUsers As String
+        For lpLmnt = 0 To lstSelUsers.Items.Count - 1
+            strUsers = strUsers & lstSelUsers.Items(lpLmnt).Value & ","
+        Next
+        strUsers = strUsers.Remove(strUsers.LastIndexOfAny(","), 1)
+        SaveWorkPath(strUsers)
+        lblmsg.Text = "Task Created Successfully"
+        Try
+            CreateWorkpathEmail(strUsers)
+        Catch objE As Exception
+            LogError(objE)
+        End Try
+
+    End Sub
+End Class

@@ -1,0 +1,90 @@
+Imports System.Web.UI.WebControls
+
+Public Class ViewWorkFlow
+    Inherits System.Web.UI.Page
+    Protected WithEvents tblwf As System.Web.UI.WebControls.Table
+    Protected WithEvents frmView As System.Web.UI.HtmlControls.HtmlForm
+
+    Private m_intUserID As Integer
+    Dim objda As DataAccess
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private designerPlaceholderDeclaration As System.Object
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        'Put user code to initialize the page here
+        m_intUserID = Session("UserID")
+        LoadPendingTasks()
+
+
+    End Sub
+
+    Private Sub LoadPendingTasks()
+        objda = New DataAccess
+        Dim dr As OleDb.OleDbDataReader
+        Dim sql As String = "SELECT WorkFlow.RID, WorkFlow.kFile, WorkFlow.cDesc, WorkFlow.cPriority, WorkFlow.iDueDate, WorkFlow.kNextAssignee" _
+        & " FROM WorkFlow INNER JOIN WorkFlowHistory ON WorkFlow.RID = WorkFlowHistory.kWorkFlow" _
+        & " WHERE(WorkFlow.kNextAssignee = " & m_intUserID & " And WorkFlowHistory.kAction = 10 and Workflow.kstatus not in (5,6,10) And Workflowhistory.kWorkspace =" & Session("WSID") & ") " _
+        & " union select  WorkFlow.RID, WorkFlow.kFile, WorkFlow.cDesc, WorkFlow.cPriority,WorkFlow.iDueDate, WorkFlow.kNextAssignee from workflow where " _
+        & " Workflow.kstatus not in (5,6,10) and workflow.cusers like '%" & m_intUserID & "%' and workflow.ctype = 'wt' " _
+        & " and " & m_intUserID & " not in (select kusers from workflowhistory where kworkflow = workflow.rid)"
+
+        Try
+            dr = objda.GetDataReader(sql)
+            Dim counter As Integer = 1
+            While dr.Read
+                Dim tr As New TableRow
+                tr.HorizontalAlign = HorizontalAlign.Center
+                tr.VerticalAlign = VerticalAlign.Middle
+                Dim i As Integer
+                Math.DivRem(counter, 2, i)
+                If i = 0 Then
+                    tr.CssClass = "gridbg"
+                End If
+                counter += 1
+                Dim curax As New TableCell
+                Dim cura As New TableCell
+                Dim curai As New TableCell
+                Dim curB As New TableCell
+                Dim curC As New TableCell
+
+                curax.Text = dr("cPriority")
+                cura.Text = General.getTaskOwner(dr("rid"))
+                curai.Text = "<a href=""ViewWorkFlowDetails.aspx?RID=" & dr("rid") & """>" & General.LimitChars(dr("cDesc"), 40) & "</a>"
+                curB.Text = General.GetDateTime(dr("iDueDate"), "")
+                curC.Text = "<a href=""WFHistory.aspx?rid=" & dr("rid") & """>" & "Show" & "</a>"
+
+
+                tr.Cells.Add(curax)
+                tr.Cells.Add(cura)
+                tr.Cells.Add(curai)
+                tr.Cells.Add(curB)
+                tr.Cells.Add(curC)
+                tblwf.Rows.Add(tr)
+
+            End While
+        Catch ex As Exception
+            General.LogError(ex)
+        Finally
+            dr.Close()
+            objda = Nothing
+        End Try
+    End Sub
+
+    Private Sub lnkfinished_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Response.Redirect("tasksStatus.aspx")
+    End Sub
+End Class

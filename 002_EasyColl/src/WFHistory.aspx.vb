@@ -1,0 +1,85 @@
+Imports System.Web.UI.WebControls
+
+Public Class WFHistory
+    Inherits System.Web.UI.Page
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Private designerPlaceholderDeclaration As System.Object
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        'Put user code to initialize the page here
+        Dim intFileId As Integer = CInt(Request.QueryString("rid"))
+        ListHistory(intFileId)
+    End Sub
+    Private Sub ListHistory(ByVal intWFID As Integer)
+
+        Dim sql As String = "SELECT WorkFlowHistory.RID, WorkFlow.RID as WFID, " _
+        & " (Users.cfirstname + ' ' +  Users.clastname) as cusername, WorkFlowHistory.iDate, WorkFlowHistory.iTime, Actions.cName, WorkFlowHistory.cComments" _
+        & " FROM (((WorkFlow INNER JOIN WorkFlowHistory ON WorkFlow.RID = WorkFlowHistory.kWorkFlow) " _
+        & "INNER JOIN Users ON WorkFlowHistory.kUsers = Users.RID) INNER JOIN Actions ON WorkFlowHistory.kAction = Actions.RID) " _
+        & " where WorkFlow.RID = " & intWFID
+        'NOTE: Although it is used for file history, the column names should be the same 
+        'which is why the same function is being used
+        Dim objda As New DataAccess
+        Dim dr As OleDb.OleDbDataReader
+
+
+        Try
+            dr = objda.GetDataReader(sql)
+            Dim counter As Integer = 1
+            While dr.Read
+                Dim tr As New TableRow
+                tr.HorizontalAlign = HorizontalAlign.Center
+                tr.VerticalAlign = VerticalAlign.Middle
+                Dim i As Integer
+                Math.DivRem(counter, 2, i)
+                If i = 0 Then
+                    tr.CssClass = "gridbg"
+                End If
+                counter += 1
+
+                'creating the cells in the row
+                Dim cura As New TableCell
+                Dim curB As New TableCell
+                Dim curC As New TableCell
+                Dim curD As New TableCell
+
+                cura.Text = dr("cusername")
+                curB.Text = General.GetDateTime(dr("idate"), dr("itime"))
+                curC.Text = dr("cname")
+
+                curD.Text = dr("cComments")
+
+                'now adding 4 cells in the row
+                tr.Cells.Add(cura)
+                tr.Cells.Add(curB)
+                tr.Cells.Add(curC)
+                tr.Cells.Add(curD)
+
+                tblFileHistory.Rows.Add(tr)
+            End While
+
+        Catch ex As Exception
+            General.LogError(ex)
+        Finally
+            dr.Close()
+            objda = Nothing
+        End Try
+
+    End Sub
+
+End Class

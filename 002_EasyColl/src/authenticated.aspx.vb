@@ -1,0 +1,70 @@
+Imports System.Web.UI.WebControls
+
+Public Class Authenticated
+    Inherits System.Web.UI.Page
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    'NOTE: The following placeholder declaration is required by the Web Form Designer.
+    'Do not delete or move it.
+    Private designerPlaceholderDeclaration As System.Object
+
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim WSDR As System.Data.OleDb.OleDbDataReader
+        Dim odw As New DataAccess
+        Dim sql As String = "Select rid,cemail,cfirstname,clastname from Users where kstatus = (select rid from status where cName='Authenticated' and cType='User') and kRoles <> 1"
+        WSDR = odw.GetDataReader(sql)
+        Dim trn As Integer = 1
+        Dim evn As Integer
+
+        Try
+            While WSDR.Read
+                Dim tr As New TableRow
+                tr.HorizontalAlign = HorizontalAlign.Center
+                tr.VerticalAlign = VerticalAlign.Middle
+
+                Math.DivRem(trn, 2, evn)
+                If evn = 0 Then
+                    tr.CssClass = "gridbg"
+                End If
+                trn = trn + 1
+                Dim tc1 As New TableCell
+                Dim tc2 As New TableCell
+                Dim tc3 As New TableCell
+                Dim tc4 As New TableCell
+
+                tc1.Text = "<input type=""checkbox"" name=""chkrow"" class=""chkbox"" value=" & WSDR.Item("rid") & ">"
+                tc2.Text = "<a href=""userdetail.aspx?RID=" & WSDR.Item("rid") & """>" & Server.HtmlEncode(CStr(CFN(WSDR.Item("cfirstname"), ""))) & "</a>"
+                tc3.Text = Server.HtmlEncode(CStr(CFN(WSDR.Item("clastname"), "")))
+                tc4.Text = Server.HtmlEncode(CStr(CFN(WSDR.Item("cemail"), "")))
+
+                tr.Cells.Add(tc1)
+                tr.Cells.Add(tc2)
+                tr.Cells.Add(tc3)
+                tr.Cells.Add(tc4)
+
+                Me.tblusers.Rows.Add(tr)
+            End While
+
+        Catch ex As Exception
+            LogError(ex)
+        Finally
+            WSDR.Close()
+            odw = Nothing
+        End Try
+    End Sub
+
+End Class
