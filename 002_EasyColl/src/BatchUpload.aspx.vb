@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 Imports ICSharpCode.SharpZipLib.Zip
 Public Class BatchUpload
     Inherits System.Web.UI.Page

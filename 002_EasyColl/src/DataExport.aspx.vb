@@ -1,5 +1,5 @@
 Imports System.Configuration
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.IO
 Imports System.Web.UI.WebControls
 Imports ICSharpCode.SharpZipLib

@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 
 Public Class EmailDoc
     Inherits System.Web.UI.Page

@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Web
 Module Emails
     Public AdminEmailID As String = System.Configuration.ConfigurationSettings.AppSettings.Get("AdminEmailID")

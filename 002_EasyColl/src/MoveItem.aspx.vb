@@ -76,7 +76,7 @@ Public Class MoveItem
 
     Private Sub fillSelected()
 
-        Dim tdr As System.Data.OleDb.OleDbDataReader
+        Dim tdr As OleDb.OleDbDataReader
         Dim da As New DataAccess()
         If chrType = "D" Then
             Try
@@ -130,7 +130,7 @@ Public Class MoveItem
         Dim IDs As System.Array
         Dim intCount As Integer
         Dim da As New DataAccess()
-        Dim tdr As System.Data.OleDb.OleDbDataReader
+        Dim tdr As OleDb.OleDbDataReader
 
         IDs = strIDs.Split(CType(",", Char))
 
@@ -229,7 +229,7 @@ Public Class MoveItem
 
     Private Sub fillAllFolders()
 
-        Dim tdr, tdr1, tdr2 As System.Data.OleDb.OleDbDataReader
+        Dim tdr, tdr1, tdr2 As OleDb.OleDbDataReader
         Dim da As New DataAccess
         Dim Sql As String
 

@@ -97,7 +97,7 @@ Public Class UploadFile
 			Try
 				oDa = New DataAccess()
                 oDa.ExecuteQuery(strVer)
-			Catch ex As System.Data.OleDb.OleDbException
+			Catch ex As OleDb.OleDbException
                 EasyColl.General.LogError(ex)
                 Exit Sub
 			End Try

@@ -23,7 +23,7 @@ Public Class Authenticated
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim WSDR As System.Data.OleDb.OleDbDataReader
+        Dim WSDR As OleDb.OleDbDataReader
         Dim odw As New DataAccess
         Dim sql As String = "Select rid,cemail,cfirstname,clastname from Users where kstatus = (select rid from status where cName='Authenticated' and cType='User') and kRoles <> 1"
         WSDR = odw.GetDataReader(sql)

@@ -1,7 +1,7 @@
 Imports System.Web.Services
 Imports System.ComponentModel
 Imports System.IO
-Imports System.Data.OleDb
+Imports OleDb
 
 <System.Web.Services.WebService(Namespace:="http://tempuri.org/EasyColl/intelliws")> _
 Public Class intelliws

@@ -26,7 +26,7 @@ Public Class ListWorkSpace
         If Not IsNothing(Request.QueryString().Item("delrid")) Then
             DeleteWorkspace(CInt(Request.QueryString().Item("delrid")))
         End If
-        Dim WSDR As System.Data.OleDb.OleDbDataReader
+        Dim WSDR As OleDb.OleDbDataReader
         Dim odw As New DataAccess
         Dim sql As String = "Select rid,cname,cdesc from Workspaces"
         WSDR = odw.GetDataReader(sql)

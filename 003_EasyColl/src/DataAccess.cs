@@ -1,5 +1,5 @@
 using System.Data;
-using System.Data.OleDb;
+using OleDb;
 using System.Data.SqlClient;
 using System.Configuration;
 

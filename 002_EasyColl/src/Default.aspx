@@ -1,0 +1,1 @@
+<%@ Page AutoEventWireup="false" Codebehind="_Default.aspx.vb" Inherits="EasyColl._Default" %>
