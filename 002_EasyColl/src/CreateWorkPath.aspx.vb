@@ -67,7 +67,7 @@ Public Class CreateWorkPath
                 cmbMonth.Items.Add(New ListItem(lpLmnt, lpLmnt))
             End If
         Next
-        For lpLmnt = 2005 To 2020
+        For lpLmnt = 2005 To Now.Year + 15
             cmbYear.Items.Add(New ListItem(lpLmnt, lpLmnt))
         Next
         Dim lpLmnt1 As Integer
@@ -175,7 +175,7 @@ Public Class CreateWorkPath
         objda = New DataAccess
         Dim strquery As String
         Try
-            strquery = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & CStr(intkWorkFlow) & "," & CStr(m_intWorkspace) & "," & CStr(m_intUserID) & ",10,''," & GetNumDate() & "," & GetNumTime() & ")"
+            strquery = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & CStr(intkWorkFlow) & "," & CStr(m_intWorkspace) & "," & CStr(m_intUserID) & ",10,''," & GetNumDate() & ",'" & GetNumTime() & "')"
             objda.ExecuteQuery(strquery)
         Catch objE As Exception
             LogError(objE)

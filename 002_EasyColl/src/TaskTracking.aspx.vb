@@ -91,7 +91,7 @@ Public Class TaskTracking
         Dim intrid As Integer = CInt(Request.Form("chkrow"))
         Dim objDa As New DataAccess
         objDa.ExecuteQuery("Update WorkFlow set kstatus = 10 where rid = " & intrid)
-        Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intrid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",14,'Archived'," & GetNumDate() & "," & GetNumTime() & ")"
+        Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intrid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",14,'Archived'," & GetNumDate() & ",'" & GetNumTime() & "')"
         objDa.ExecuteQuery(strSQL)
         objDa = Nothing
         Response.Redirect("TaskTracking.aspx")
@@ -101,7 +101,7 @@ Public Class TaskTracking
         Dim intRid As Integer = CInt(Request.Form("chkrow"))
         Dim objDa As New DataAccess
         objDa.ExecuteQuery("Update WorkFlow set kstatus = 6 where rid = " & intRid)
-        Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intRid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",13,'Cancelled'," & GetNumDate() & "," & GetNumTime() & ")"
+        Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intRid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",13,'Cancelled'," & GetNumDate() & ",'" & GetNumTime() & "')"
         objDa.ExecuteQuery(strSQL)
         objDa = Nothing
         Response.Redirect("TaskTracking.aspx")

@@ -115,7 +115,7 @@ Public Class ViewWorkFlowDetails
         End If
 
         objda.ExecuteQuery(sql)
-        sql = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & CInt(ViewState("intWFID")) & "," & 1 & "," & ViewState("intUserID") & ",11" & ",'" & Replace(Trim(txtcomm.Text), "'", "''") & "'," & General.GetNumDate & "," & General.GetNumTime & ")"
+        sql = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & CInt(ViewState("intWFID")) & "," & 1 & "," & ViewState("intUserID") & ",11" & ",'" & Replace(Trim(txtcomm.Text), "'", "''") & "'," & General.GetNumDate & ",'" & General.GetNumTime & "')"
 
         objda.ExecuteQuery(sql)
         Me.lblmsg.Text = "Task Forwarded"
@@ -131,7 +131,7 @@ Public Class ViewWorkFlowDetails
         sql = "Update WorkFlow set kNextAssignee =" & CInt(Me.cmbNext.SelectedValue) & " where RID =" & CInt(ViewState("intWFID"))
 
         objda.ExecuteQuery(sql)
-        sql = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & CInt(ViewState("intWFID")) & "," & 1 & "," & ViewState("intUserID") & ",12" & ",'" & Replace(Trim(txtcomm.Text), "'", "''") & "'," & General.GetNumDate & "," & General.GetNumTime & ")"
+        sql = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & CInt(ViewState("intWFID")) & "," & 1 & "," & ViewState("intUserID") & ",12" & ",'" & Replace(Trim(txtcomm.Text), "'", "''") & "'," & General.GetNumDate & ",'" & General.GetNumTime & "')"
 
         objda.ExecuteQuery(sql)
         Me.lblmsg.Text = "Task Reverted"
