@@ -61,7 +61,7 @@ Public Class UserDetail
                 txtlname.Value = dtr.Item("clastname")
                 txtemail.Value = dtr.Item("cemail")
                 strworkspace = dtr.Item("cWorkspaces")
-                If Not IsDBNull(dtr.Item("cPermissions")) Then LoadPermissions(dtr.Item("cPermissions"))
+                If CFN(dtr.Item("cPermissions")) <> "" Then LoadPermissions(dtr.Item("cPermissions"))
                 Select Case CFN(dtr.Item("kstatus"), 0)
                     Case 2
                         'this means this is a User account which is already authenticated

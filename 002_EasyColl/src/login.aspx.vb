@@ -112,7 +112,7 @@ Public Class Login
         Dim objdata As DataAccess
         Try
             objdata = New DataAccess
-            objdata.ExecuteQuery("Insert into UserLog(kuser,idate,itime,kworkspace) values(" & intUser & "," & GetNumDate() & "," & GetNumTime() & "," & intWS & ")")
+            objdata.ExecuteQuery("Insert into UserLog(kuser,idate,itime,kworkspace) values(" & intUser & "," & GetNumDate() & ",'" & GetNumTime() & "'," & intWS & ")")
         Catch ex As Exception
             LogError(ex)
         Finally

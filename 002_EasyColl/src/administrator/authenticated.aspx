@@ -1,0 +1,11 @@
+<%@ Page AutoEventWireup="false" Codebehind="authenticated.aspx.vb" Inherits="EasyColl.Authenticated" %>
+<html>
+<head><title>Authenticated users</title><link rel="stylesheet" href="../styles.css"></head>
+<body>
+<p><a href="userlist.aspx">Pending users</a> | <a href="authenticated.aspx">Authenticated users</a> | <a href="blockedusers.aspx">Blocked users</a> | <a href="createworkspace.aspx">Create workspace</a> | <a href="listworkspace.aspx">Workspaces</a> | <a href="userlog.aspx">User log</a> | <a href="frmcode.aspx">Serial key</a> | <a href="logoutadmin.aspx">Logout</a></p>
+<form id="frmusers" method="post" runat="server">
+<h3>Authenticated users</h3>
+<asp:Table id="tblusers" runat="server" CellPadding="4" Width="100%"><asp:TableHeaderRow><asp:TableHeaderCell></asp:TableHeaderCell><asp:TableHeaderCell>First name</asp:TableHeaderCell><asp:TableHeaderCell>Last name</asp:TableHeaderCell><asp:TableHeaderCell>E-mail</asp:TableHeaderCell></asp:TableHeaderRow></asp:Table>
+</form>
+</body>
+</html>
