@@ -166,7 +166,7 @@ Public Class intelliws
         Dim myBinaryWriter As BinaryWriter
 
         Try
-            Directory.CreateDirectory(strPath)
+            Directory.CreateDirectory(strPath.Replace("\", "/"))
             osfile = New FileStream(strPath & "\" & strFileName, FileMode.Create)
             myBinaryWriter = New BinaryWriter(osfile)
             myBinaryWriter.Write(m_ofile)
@@ -235,7 +235,7 @@ Public Class intelliws
                     While dt.Read
                         dRow = mdt.NewRow()
                         dRow.Item("rid") = dt(0)
-                        dRow.Item("cname") = dr(1) & "\" & dt(1)
+                        dRow.Item("cname") = drr(1) & "\" & dr(1) & "\" & dt(1)
                         mdt.Rows.Add(dRow)
                     End While
                     dt.Close()
