@@ -48,9 +48,11 @@ Public Class UserProfile
 
             While dtrGrp.Read() 'loop through all returned lines
                 Me.ViewState.Add("rid", dtrGrp("RID"))
-                txtfname.Text = dtrGrp("cfirstname")
-                txtlname.Text = dtrGrp("clastname")
-                txtemail.Text = dtrGrp("cemail")
+                If Not IsPostBack Then
+                    txtfname.Text = dtrGrp("cfirstname")
+                    txtlname.Text = dtrGrp("clastname")
+                    txtemail.Text = dtrGrp("cemail")
+                End If
                 Me.ViewState.Add("pwd", dtrGrp("cpwd"))
             End While
         Catch ex As Exception
