@@ -39,7 +39,7 @@ http {
 }
 CONF
 cd "$data"
-export MONO_IOMAP=all
+export MONO_IOMAP=all TMPDIR="$data/tmp"
 fastcgi-mono-server4 /applications=/:"$web" /socket=tcp:127.0.0.1:$fport > "$data/logs/fastcgi.log" 2>&1 &
 fcgi=$!
 nginx -c "$data/nginx.conf" -p "$data" &

@@ -34,7 +34,7 @@ Public Class Top2
                         "where kstatus = " & 4 & ") order by rid asc")
 
         lbluser.Text = "<a target=""mainframe"" href=""UserProfile.aspx?userid=" & Session("UserID") & """>" _
-        & EasyColl.General.GetUserName(CInt(HttpContext.Current.Session("UserID"))) & "</a>"
+        & EasyColl.General.GetUserName(HttpContext.Current.Session("UserID")) & "</a>"
         lblws.Text = EasyColl.General.GetWorkspaceName(HttpContext.Current.Session("WSID"))
         oDa = Nothing
     End Sub

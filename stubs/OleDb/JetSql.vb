@@ -157,6 +157,12 @@ Namespace OleDb
             End If
         End Sub
 
+        ' SQLite gives every integer as Int64; Jet gives its Long Integer columns, ids and counts as Int32,
+        ' which the code's late-bound calls to Integer overloads (GetUserName) rely on.
+        Friend Function JetValue(ByVal value As Object) As Object
+            If TypeOf value Is Long AndAlso CLng(value) >= Integer.MinValue AndAlso CLng(value) <= Integer.MaxValue Then Return CInt(value)
+            Return value
+        End Function
     End Module
 
 End Namespace

@@ -36,7 +36,7 @@ Namespace OleDb
 
         ' Nothing when there is no row, DBNull for a NULL value.
         Public Function ExecuteScalar() As Object
-            Return Run(Function(cmd) cmd.ExecuteScalar())
+            Return Run(Function(cmd) JetValue(cmd.ExecuteScalar()))
         End Function
 
         Public Function ExecuteReader() As OleDbDataReader

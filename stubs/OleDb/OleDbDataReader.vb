@@ -17,7 +17,7 @@ Namespace OleDb
             While source.Read()
                 Dim values(Names.Length - 1) As Object
                 For i As Integer = 0 To Names.Length - 1
-                    values(i) = source.GetValue(i)
+                    values(i) = JetValue(source.GetValue(i))
                 Next
                 Rows.Add(values)
             End While
