@@ -43,7 +43,7 @@ Public Class EmailDoc
         Call FileForwardEmail(User.Identity.Name, Request.Form("txtemailto"), Request.Form("txtsub"), Request.Form("txtmsg"), ViewState("fileid"), ViewState("ver"), Session("WSID"))
         Dim objDataAccess As New DataAccess
         Try
-            objDataAccess.ExecuteQuery("Insert into FileHistory (kFiles,iVer,kUsers,kAction,iDate,iTime) values(" & CInt(ViewState("fileid")) & "," & CInt(ViewState("ver")) & "," & Session("UserID") & "," & AppActions.EmailFile & "," & GetNumDate() & "," & GetNumTime() & ")")
+            objDataAccess.ExecuteQuery("Insert into FileHistory (kFiles,iVer,kUsers,kAction,iDate,iTime) values(" & CInt(ViewState("fileid")) & "," & CInt(ViewState("ver")) & "," & Session("UserID") & "," & AppActions.EmailFile & "," & GetNumDate() & ",'" & GetNumTime() & "')")
         Catch ex As Exception
             LogError(ex)
         Finally

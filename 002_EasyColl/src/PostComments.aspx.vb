@@ -58,7 +58,7 @@ Public Class PostComments
             intVer = intVerID
         End If
 
-        Sql = "Insert into Comments (cMessage,kFile,iVer,kUsers,iDate,iTime) values('" & Replace(strMsg, "'", "''") & "'," & intFileID & "," & intVer & "," & intUserID & "," & General.GetNumDate & "," & General.GetNumTime & ")"
+        Sql = "Insert into Comments (cMessage,kFile,iVer,kUsers,iDate,iTime) values('" & Replace(strMsg, "'", "''") & "'," & intFileID & "," & intVer & "," & intUserID & "," & General.GetNumDate & ",'" & General.GetNumTime & "')"
         da.ExecuteQuery(Sql)
 
         da = Nothing
