@@ -40,10 +40,10 @@ Public Class DataExport
     Private Sub btnDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btndownload.Click
         Dim Path As String = ConfigurationSettings.AppSettings.Get("FilesPath")
         Dim i As Integer = cmbfolders.SelectedValue
-        Path = Path & "\" & GetFileLocation(i)
+        Path = Path & "\" & GetWorkspaceName(Session("WSID")) & "\" & GetFileLocation(i)
 
         Try
-            CreateZip(Path, ConfigurationSettings.AppSettings.Get("DataExportPath") & "\TorteTia_Data.zip")
+            CreateZip(DiskPath(Path), DiskPath(ConfigurationSettings.AppSettings.Get("DataExportPath") & "\TorteTia_Data.zip"))
         Catch ex As Exception
             LogError(ex)
         Finally
@@ -54,7 +54,7 @@ Public Class DataExport
     Private Sub CreateZip(ByVal strFolderPath As String, ByVal strOutputPath As String)
         Dim files() As String
         Dim Folders() As String
-        Folders = Directory.GetDirectories(strFolderPath)
+        If Directory.Exists(strFolderPath) Then Folders = Directory.GetDirectories(strFolderPath) Else Folders = New String() {}
         If Folders.Length = 0 Then
             lblmsg.Text = "No files found under the folder"
             Exit Sub
@@ -94,6 +94,7 @@ Public Class DataExport
         Response.AddHeader("Content-Disposition", "attachment; filename=""" & strFileName & """")
         Response.Flush()
         Response.WriteFile(strOutputPath)
+        Response.End()
     End Sub
 
     Private Sub fillAllFolders()

@@ -76,7 +76,7 @@ Public Class FileDetails
                     lblnewver.Text = "<a href=""UploadFile.aspx?fileid=" & dr("rid") & "&folderid=" & dr("kFolder") & "&ver=" & dr("iVer") & """>Upload Newer Version</a>"
                 End If
 
-                ViewState.Add("FilePath", General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & lblloc.Text & "\" & intFileID & "_" & dr("idate") & dr("iTime") & "\" & dr("cname"))
+                ViewState.Add("FilePath", DiskPath(General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & lblloc.Text & "\" & intFileID & "_" & dr("idate") & dr("iTime") & "\" & dr("cname")))
                 ViewState.Add("Filename", dr("cname"))
             End While
             'to obtain file size
@@ -98,7 +98,7 @@ Public Class FileDetails
     Private Sub PromptDownload()
         Dim dadb As New DataAccess
         Try
-            dadb.ExecuteQuery("Insert into FileHistory (kFiles,iVer,kUsers,kAction,iDate,iTime) values(" & m_FileID & "," & ViewState("Ver") & "," & Session("UserID") & "," & General.AppActions.DownloadFile & "," & GetNumDate() & "," & GetNumTime() & ")")
+            dadb.ExecuteQuery("Insert into FileHistory (kFiles,iVer,kUsers,kAction,iDate,iTime) values(" & m_FileID & "," & ViewState("Ver") & "," & Session("UserID") & "," & General.AppActions.DownloadFile & "," & GetNumDate() & ",'" & GetNumTime() & "')")
         Catch ex As Exception
             LogError(ex)
         Finally

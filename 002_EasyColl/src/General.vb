@@ -164,6 +164,16 @@ Module General
     Public FilePath As String = ConfigurationSettings.AppSettings.Get("FilesPath")
 
     ''' <summary>
+    ''' The code builds its paths on disk with "\", and the relative ones (FilesPath, ErrorLogPath,
+    ''' DataExportPath) lie under the data folder. This gives the full path in the system's form ("/"
+    ''' where that is its separator), as the directory calls and Response.WriteFile (which takes a
+    ''' relative path as one under the site) want it.
+    ''' </summary>
+    Function DiskPath(ByVal strPath As String) As String
+        Return Path.GetFullPath(strPath.Replace("\", Path.DirectorySeparatorChar))
+    End Function
+
+    ''' <summary>
     ''' Extensions are compared in upper case, so ".doc" and ".DOC" match. Only the last extension
     ''' counts. An empty name returns "" rather than the generic icon.
     ''' </summary>
@@ -389,7 +399,7 @@ Module General
 
         Dim xml As XmlTextWriter
         Try
-            strPath &= "\ErrorLog_" & Now.Year & "-" & Now.Month & "-" & Now.Day & ".xml"
+            strPath = DiskPath(strPath & "\ErrorLog_" & Now.Year & "-" & Now.Month & "-" & Now.Day & ".xml")
             ' Appended entries are Error elements, but the first entry of a new file is an
             ' exception element. Anything reading the log has to accept both.
             If File.Exists(strPath) Then

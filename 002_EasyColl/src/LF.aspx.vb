@@ -208,7 +208,7 @@ Public Class ListUsers
 
                 Dim strFolderLoc As String = FilePath & "\" & GetWorkspaceName(CInt(Session("WSID"))) & _
                                              "\" & GetFileLocation(intFolderID)
-                Dim objDIR As DirectoryInfo = New DirectoryInfo(strFolderLoc)
+                Dim objDIR As DirectoryInfo = New DirectoryInfo(DiskPath(strFolderLoc))
 
                 objDIR.Delete(True)
                 da.ExecuteQuery(strsqlFolder)
@@ -250,7 +250,7 @@ Public Class ListUsers
                                          intFileID & "_" & dr.Item("idate") & dr.Item("iTime")
                 End While
 
-                objDIR = New DirectoryInfo(strFileLoc)
+                objDIR = New DirectoryInfo(DiskPath(strFileLoc))
                 objDIR.Delete(True)
 
                 strsqlFile = "Delete from Files where RID =" & intFileID & _
@@ -397,7 +397,7 @@ Public Class ListUsers
 
             strPassval = strPassval.Remove((Len(strPassval) - 1), 1)
 
-            Response.Redirect("MoveItem.aspx?RIDs=" & strPassval & "&TYPE=" & strType & "&pfolder=" & Request.QueryString("folderid"))
+            Response.Redirect("MoveItem.aspx?RIDs=" & strPassval & "&TYPE=" & strType & "&pfolder=" & Me.ViewState("FolderID"))
        
         End If
 

@@ -142,7 +142,7 @@ Public Class MoveItem
                 While tdr.Read()
 
                     'the move file record is in the filehistory
-                    CurrentDir = New IO.DirectoryInfo(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(intFolderID, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime"))
+                    CurrentDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(intFolderID, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
 
                     'If moved file exist's move it to the parent folder
                     If (CurrentDir.Exists) Then
@@ -154,17 +154,17 @@ Public Class MoveItem
 
 
                         'Check for dir existance if does not exist then create it
-                        DestDir = New IO.DirectoryInfo(dirPath)
+                        DestDir = New IO.DirectoryInfo(DiskPath(dirPath))
 
                         If DestDir.Exists Then
 
-                            CurrentDir.MoveTo(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime"))
+                            CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
 
                         Else
 
                             'Create Dir
                             DestDir.Create()
-                            CurrentDir.MoveTo(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime"))
+                            CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
 
                         End If
                     End If
@@ -197,21 +197,21 @@ Public Class MoveItem
             For intCount = 0 To UBound(IDs)
 
                 'Get current directory
-                CurrentDir = New IO.DirectoryInfo(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(IDs(intCount), Int32)))
+                CurrentDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(IDs(intCount), Int32))))
 
                 If CurrentDir.Exists Then
 
                     'Move physical dir at the location where we move dir
-                    DestDir = New IO.DirectoryInfo(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)))
+                    DestDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32))))
 
                     If DestDir.Exists Then
-                        CurrentDir.MoveTo(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & General.GetFolderName(IDs(intCount)))
+                        CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & General.GetFolderName(IDs(intCount))))
                     Else
 
                         'Create Dir
                         DestDir.Create()
 
-                        CurrentDir.MoveTo(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & General.GetFolderName(IDs(intCount)))
+                        CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & General.GetFolderName(IDs(intCount))))
 
                     End If
                 End If

@@ -141,8 +141,8 @@ Public Class UploadFile
 			Dim objfile As System.Web.HttpPostedFile
 
 			objfile = uploadfile.PostedFile
-			System.IO.Directory.CreateDirectory(strPath)
-			objfile.SaveAs(strPath & "\" & strFileName)
+			System.IO.Directory.CreateDirectory(DiskPath(strPath))
+			objfile.SaveAs(DiskPath(strPath & "\" & strFileName))
             If chknotify.Checked = True Then
                 If m_iVer > 0 Then
                     Emails.FileUploadEmail(Session("WSID"), strFileName, True)

@@ -4,6 +4,7 @@ Public Class Browser
     Private ReadOnly client As HttpClient
     Public Url As Uri
     Public Html As String = ""
+    Public Bytes As Byte()
 
     Public Sub New(ByVal baseUrl As String)
         Dim handler As New HttpClientHandler()
@@ -81,6 +82,7 @@ Public Class Browser
     Private Function Send(ByVal request As HttpRequestMessage) As String
         Dim response As HttpResponseMessage = client.SendAsync(request).Result
         Url = response.RequestMessage.RequestUri
+        Bytes = response.Content.ReadAsByteArrayAsync().Result
         Html = response.Content.ReadAsStringAsync().Result
         If response.StatusCode <> HttpStatusCode.OK Then Throw New HttpRequestException(CInt(response.StatusCode) & " " & Url.ToString() & vbLf & Html)
         Return Html
