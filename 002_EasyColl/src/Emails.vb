@@ -61,7 +61,7 @@ Module Emails
         strbody = strMsg
         em.MailBody = strbody
         em.MailSubject = strSub
-        em.Attachments = strFilePath.Replace("\", IO.Path.DirectorySeparatorChar)
+        em.Attachments = DiskPath(strFilePath)
         em.SendMail()
     End Sub
 

@@ -166,7 +166,7 @@ Public Class intelliws
         Dim myBinaryWriter As BinaryWriter
 
         Try
-            Directory.CreateDirectory(strPath.Replace("\", "/"))
+            Directory.CreateDirectory(DiskPath(strPath))
             osfile = New FileStream(strPath & "\" & strFileName, FileMode.Create)
             myBinaryWriter = New BinaryWriter(osfile)
             myBinaryWriter.Write(m_ofile)
