@@ -3,13 +3,21 @@
 Public Class SiteFixture
     Implements IDisposable
 
-    Public Const Port As Integer = 18080
-    Public ReadOnly BaseUrl As String = "http://127.0.0.1:" & Port & "/"
+    Public ReadOnly Port As Integer
+    Public ReadOnly BaseUrl As String
     Public ReadOnly DataDir As String = Path.Combine(Path.GetTempPath(), "easycoll-tests-" & Guid.NewGuid().ToString("N"))
-    Public ReadOnly Mail As New SmtpSink()
+    Public ReadOnly Mail As SmtpSink
     Private ReadOnly site As Process
 
     Public Sub New()
+        Me.New(18080, New SmtpSink())
+    End Sub
+
+    ''' <summary>Starts the site on the given port; with mail Nothing no SMTP sink runs (for tests run beside these).</summary>
+    Protected Sub New(ByVal port As Integer, ByVal mail As SmtpSink)
+        Me.Port = port
+        BaseUrl = "http://127.0.0.1:" & port & "/"
+        Me.Mail = mail
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(root, "start-site.sh"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
@@ -49,7 +57,7 @@ Public Class SiteFixture
     Public Sub Dispose() Implements IDisposable.Dispose
         Process.Start("kill", "-TERM " & site.Id).WaitForExit()
         site.WaitForExit(20000)
-        Mail.Dispose()
+        If Mail IsNot Nothing Then Mail.Dispose()
     End Sub
 End Class
 

@@ -5,10 +5,11 @@ Imports TorteTia_Addin
 
 ' The add-in's jobs, run as a user runs them: the Office stand-in (stubs/OfficeHost) loads the
 ' add-in and the add-in's button on its bar is clicked. Needs a display (xvfb-run).
+' The send form's web service jobs run against the site, started the README way (AddinSite).
 Public Class AddinTests
-    Implements IDisposable
+    Implements IDisposable, IClassFixture(Of AddinSite)
 
-    ' No site runs for these tests: an address where nothing listens, so the send form opens and
+    ' For the tests that need no site: an address where nothing listens, so the send form opens and
     ' shows the connection error. A test against the running site writes the site's address here.
     Private Const NoSite As String = "http://127.0.0.1:9/tortetia"
 
@@ -16,8 +17,10 @@ Public Class AddinTests
     Private ReadOnly m_oldDir As String = Environment.CurrentDirectory
     ''' <summary>The texts of the message boxes the last Click showed.</summary>
     Private m_shown As List(Of String)
+    Private ReadOnly site As AddinSite
 
-    Public Sub New()
+    Public Sub New(ByVal site As AddinSite)
+        Me.site = site
         ' The add-in keeps wsurl.int, intdt1.int and intdt2.int in the current folder.
         Directory.CreateDirectory(m_dir)
         Environment.CurrentDirectory = m_dir
@@ -65,6 +68,11 @@ Public Class AddinTests
 
     Private Function OpenSendForm() As frmTorteTia
         Return ClickAddin(StartHost(New OfficeApplication("word", Path.Combine(m_dir, "letter.txt"))))
+    End Function
+
+    Private Function OpenSendFormOnSite() As frmTorteTia
+        File.WriteAllText("wsurl.int", site.BaseUrl.TrimEnd("/"c))
+        Return OpenSendForm()
     End Function
 
     Private Shared Function Find(Of T As Control)(ByVal form As Form, ByVal name As String) As T
@@ -124,16 +132,50 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub SaveCredentialsWritesThemAndUncheckForgetsThem()
-        Dim form As frmTorteTia = OpenSendForm()
+    Public Sub SendFormListsSiteWorkspacesAndRefillsFoldersOnWorkspaceChange()
+        site.Sql("INSERT INTO Workspaces (cName) VALUES ('adWs');" &
+                 "INSERT INTO Folders (cName, kParent, kWorkspace) VALUES ('adTop', 0, (SELECT max(RID) FROM Workspaces));" &
+                 "INSERT INTO Folders (cName, kParent, kWorkspace) VALUES ('adSub', (SELECT max(RID) FROM Folders), (SELECT max(RID) FROM Workspaces));" &
+                 "INSERT INTO Folders (cName, kParent, kWorkspace) VALUES ('adGeneral', 0, 1);")
+        Dim form As frmTorteTia = OpenSendFormOnSite()
+        Assert.Empty(m_shown)
+        Dim workspaces As ComboBox = Find(Of ComboBox)(form, "cmbWorkspace"), folders As ComboBox = Find(Of ComboBox)(form, "cmbFolder")
+        Assert.Equal("General", workspaces.Text)
+        Assert.Contains("adGeneral", folders.Items.Cast(Of Object).Select(AddressOf folders.GetItemText))
+        workspaces.SelectedIndex = workspaces.FindStringExact("adWs")
+        Assert.Equal({"\", "adTop", "adTop\adSub"}, folders.Items.Cast(Of Object).Select(AddressOf folders.GetItemText))
+    End Sub
+
+    <Fact>
+    Public Sub SaveCredentialsWritesThemForNextOpenAndUncheckForgetsThem()
+        Dim form As frmTorteTia = OpenSendFormOnSite()
         Find(Of TextBox)(form, "txtUser").Text = "ann "
         Find(Of TextBox)(form, "txtPass").Text = "secret"
         Dim save As CheckBox = Find(Of CheckBox)(form, "chkSave")
         save.Checked = True
         Assert.Equal("ann", File.ReadAllLines("intdt1.int").Single())
         Assert.Equal("secret", File.ReadAllLines("intdt2.int").Single())
+        form.Close()
+
+        form = OpenSendFormOnSite()
+        save = Find(Of CheckBox)(form, "chkSave")
+        Assert.True(save.Checked)
+        Assert.Equal("ann", Find(Of TextBox)(form, "txtUser").Text)
+        Assert.Equal("secret", Find(Of TextBox)(form, "txtPass").Text)
         save.Checked = False
         Assert.False(File.Exists("intdt1.int") OrElse File.Exists("intdt2.int"))
+    End Sub
+
+    ' The upload's login, workspace and name checks lie behind the licence check: with no licence
+    ' registered the service's refusal is the answer the form shows.
+    <Fact>
+    Public Sub SendUploadsThroughServiceAndShowsItsAnswer()
+        Dim form As frmTorteTia = OpenSendFormOnSite()
+        Find(Of TextBox)(form, "txtUser").Text = "admin"
+        Find(Of TextBox)(form, "txtPass").Text = "admin"
+        Click(Sub() Find(Of Button)(form, "btnSend").PerformClick())
+        Assert.Equal({"Not allowed"}, m_shown)
+        Assert.Equal("0", site.Sql("SELECT count(*) FROM Files;"))
     End Sub
 
     <Fact>
@@ -150,5 +192,15 @@ Public Class AddinTests
         Find(Of Button)(form, "btnCancel").PerformClick()
         Assert.True(form.IsDisposed)
         Assert.Empty(Application.OpenForms.OfType(Of frmTorteTia)())
+    End Sub
+End Class
+
+' The site for the add-in's tests, started as the site tests start it, but on port 18090 so that both
+' can run at once, and with no SMTP sink (the site tests' sink holds port 25).
+Public Class AddinSite
+    Inherits SiteFixture
+
+    Public Sub New()
+        MyBase.New(18090, Nothing)
     End Sub
 End Class
