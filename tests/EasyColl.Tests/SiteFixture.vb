@@ -32,7 +32,10 @@ Public Class SiteFixture
             Try
                 If New Browser(BaseUrl).GetPage("login.aspx").Contains("usrname") Then Exit Do
             Catch ex As Exception
-                If Now > deadline Then Throw New Exception("The site did not start: " & ex.Message)
+                If Now > deadline Then
+                    Dispose()
+                    Throw New Exception("The site did not start: " & ex.Message)
+                End If
             End Try
             Threading.Thread.Sleep(1000)
         Loop
