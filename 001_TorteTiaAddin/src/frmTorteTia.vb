@@ -91,14 +91,13 @@ Public Class frmTorteTia
             txtUser.Text = L1
             txtPass.Text = L2
 
-            If Len(L1) > 0 Then chkSave.Checked = True
-
         Catch ex As Exception
         Finally
             t1.Close()
             t2.Close()
 
         End Try
+        If Len(L1) > 0 Then chkSave.Checked = True
 
     End Sub
     Private Sub FillFolder()

@@ -8,7 +8,7 @@ Module Emails
     Public Sub FileUploadEmail(ByVal intWSID As Integer, ByVal FileName As String, Optional ByVal isVer As Boolean = False)
         Dim objdatareader As OleDbDataReader
         Dim strTo As String
-        Dim strsql As String = "SELECT rid,cEmail from users where cworkspaces like '%" & intWSID & "%' and not cemail = 'admin'"
+        Dim strsql As String = "SELECT rid,cEmail from users where cworkspaces like '%" & intWSID & "%'"
         Dim objDataAccess As New DataAccess
         Try
             objdatareader = objDataAccess.GetDataReader(strsql)

@@ -157,11 +157,14 @@ Public Class AddinTests
         Assert.Equal("secret", File.ReadAllLines("intdt2.int").Single())
         form.Close()
 
-        form = OpenSendFormOnSite()
-        save = Find(Of CheckBox)(form, "chkSave")
-        Assert.True(save.Checked)
-        Assert.Equal("ann", Find(Of TextBox)(form, "txtUser").Text)
-        Assert.Equal("secret", Find(Of TextBox)(form, "txtPass").Text)
+        For opening As Integer = 1 To 2
+            form = OpenSendFormOnSite()
+            save = Find(Of CheckBox)(form, "chkSave")
+            Assert.True(save.Checked)
+            Assert.Equal("ann", Find(Of TextBox)(form, "txtUser").Text)
+            Assert.Equal("secret", Find(Of TextBox)(form, "txtPass").Text)
+            If opening = 1 Then form.Close()
+        Next
         save.Checked = False
         Assert.False(File.Exists("intdt1.int") OrElse File.Exists("intdt2.int"))
     End Sub

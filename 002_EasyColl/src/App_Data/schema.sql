@@ -30,4 +30,4 @@ INSERT INTO Actions VALUES (1, 'UploadFile'), (2, 'DeleteFile'), (3, 'CreateFold
   (13, 'Cancelled'), (14, 'Archived');
 INSERT INTO Workspaces (cName, cDesc) VALUES ('General', 'Default workspace');
 INSERT INTO Users (cEmail, cPwd, cFirstName, cLastName, cWorkspaces, kStatus, kRoles, cPermissions)
-  VALUES ('admin', 'admin', 'System', 'Administrator', '1;', 2, 1, '1;2;3;4;5;6;7;8');
+  VALUES ('admin', 'admin', 'System', 'Administrator', '', 2, 1, '1;2;3;4;5;6;7;8');
