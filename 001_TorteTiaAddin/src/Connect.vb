@@ -119,8 +119,10 @@ Public Class Connect
         If Len(Dummy) = 0 Then
             S_CopyBmpToClipboard = False
         Else
-            MyDataObject.SetData(DataFormats.Bitmap, System.Drawing.Image.FromFile(BmpFileName))
-            Clipboard.SetDataObject(MyDataObject)
+            Using bmp As System.Drawing.Image = System.Drawing.Image.FromFile(BmpFileName)
+                MyDataObject.SetData(DataFormats.Bitmap, bmp)
+                Clipboard.SetDataObject(MyDataObject, True)
+            End Using
             S_CopyBmpToClipboard = True
         End If
 
@@ -155,9 +157,13 @@ Public Class Connect
             ' The document is saved before its path is read, so the file handed to the form
             ' holds the current content.
             applicationObject.Application.ActiveDocument.save()
-            m_filepath = applicationObject.Application.ActiveDocument.path & "\" & applicationObject.Application.ActiveDocument.Name
-            Dim frm_tortetia As New frmTorteTia(m_filepath)
-            frm_tortetia.Show()
+            If (Not (applicationObject.Application.ActiveDocument.path = "")) Then
+                m_filepath = applicationObject.Application.ActiveDocument.path & "\" & applicationObject.Application.ActiveDocument.Name
+                Dim frm_tortetia As New frmTorteTia(m_filepath)
+                frm_tortetia.Show()
+            Else
+                MsgBox("Please save the file and try again", MsgBoxStyle.Information, "TorteTia")
+            End If
         Else
 
         End If

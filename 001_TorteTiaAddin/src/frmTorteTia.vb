@@ -89,7 +89,7 @@ Public Class frmTorteTia
             L2 = t2.ReadLine
 
             txtUser.Text = L1
-            txtPass.Text = L2
+            txtPass.Text = System.Text.Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(L2), Nothing, DataProtectionScope.CurrentUser))
 
         Catch ex As Exception
         Finally
@@ -105,6 +105,7 @@ Public Class frmTorteTia
 
         Dim objws As New localhost.intelliws
         objws.Url = m_strurl + "/intelliws.asmx"
+        If cmbWorkspace.SelectedItem Is Nothing Then Exit Sub
         dt = objws.getFolders(CType(cmbWorkspace.SelectedItem, DataRowView)(0)).Tables(0)
         cmbFolder.DataSource = dt
         cmbFolder.DisplayMember = "cname"
@@ -135,7 +136,7 @@ Public Class frmTorteTia
             Dim t1 As New System.IO.StreamWriter("intdt1.int")
             Dim t2 As New System.IO.StreamWriter("intdt2.int")
             t1.WriteLine(Trim(txtUser.Text))
-            t2.WriteLine(Trim(txtPass.Text))
+            t2.WriteLine(Convert.ToBase64String(ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(Trim(txtPass.Text)), Nothing, DataProtectionScope.CurrentUser)))
             t1.Close()
             t2.Close()
 
@@ -179,7 +180,8 @@ Public Class frmTorteTia
     End Sub
 
     Private Sub frmTorteTia_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        If chkSave.Checked = False Then
+        If chkSave.Checked = True Then
+            chkSave_CheckedChanged(sender, e)
         End If
     End Sub
 
@@ -195,7 +197,7 @@ Public Class frmTorteTia
             MsgBox("No help file found, contact support team", MsgBoxStyle.Information, "TorteTia")
         End If
 
-        lnklink.LinkVisited = True
+        lnkhelp.LinkVisited = True
 
     End Sub
 

@@ -150,12 +150,13 @@ Public Class AddinTests
     Public Sub SaveCredentialsWritesThemForNextOpenAndUncheckForgetsThem()
         Dim form As frmTorteTia = OpenSendFormOnSite()
         Find(Of TextBox)(form, "txtUser").Text = "ann "
-        Find(Of TextBox)(form, "txtPass").Text = "secret"
         Dim save As CheckBox = Find(Of CheckBox)(form, "chkSave")
         save.Checked = True
-        Assert.Equal("ann", File.ReadAllLines("intdt1.int").Single())
-        Assert.Equal("secret", File.ReadAllLines("intdt2.int").Single())
+        ' typed after the box was ticked: saved as the form closes
+        Find(Of TextBox)(form, "txtPass").Text = "secret"
         form.Close()
+        Assert.Equal("ann", File.ReadAllLines("intdt1.int").Single())
+        Assert.DoesNotContain("secret", File.ReadAllText("intdt2.int"))
 
         For opening As Integer = 1 To 2
             form = OpenSendFormOnSite()
