@@ -54,7 +54,7 @@ Public Class BatchUpload
                     lblmsg.Text = "A file already exist with the same name"
                 Else
                     RunSql("Insert into Files(cName,cDesc,kFolder,kStatus,kWorkspace) values(?,'',?,8,?)", strFile, targetdir.SelectedValue, Session("WSID"))
-                    intFileID = objda.ExecuteScaler("Select max(rid) from Files")
+                    intFileID = RunSql("Select max(rid) from Files where cName = ? and kFolder = ? and kWorkspace = ?", strFile, targetdir.SelectedValue, Session("WSID"))
                     strDate = GetNumDate()
                     strTime = GetNumTime()
                     RunSql("Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(?,1,?,?,?,?)", intFileID, Session("UserID"), AppActions.UploadFile, strDate, strTime)
@@ -110,7 +110,9 @@ Public Class BatchUpload
                     While objdr2.Read
                         targetdir.Items.Add(New ListItem(objdr.Item("cname") & "\" & objdr1.Item("cname") & "\" & objdr2.Item("cname"), objdr2.Item("rid")))
                     End While
+                    objdr2.Close()
                 End While
+                objdr1.Close()
             End While
 
         Catch ex As Exception

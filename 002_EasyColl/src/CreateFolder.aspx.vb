@@ -39,7 +39,8 @@ Public Class CreateFolder
             End If
 
         Catch objE As Exception
-
+            LogError(objE)
+            Exit Sub
         Finally
 
         End Try
@@ -48,7 +49,7 @@ Public Class CreateFolder
         Try
             strquery = "Insert into Folders (cName,cDesc,kParent,kWorkspace) values('" & Replace(txtname.Value, "'", "''") & "','" & Replace(txtdesc.Value, "'", "''") & "'," & m_intFolderID & "," & Session("WSID") & ")"
             objda.ExecuteQuery(strquery)
-            Response.Redirect("listfiles.aspx?folderid=" + CStr(m_intFolderID))
+            Response.Redirect("listfiles.aspx?folderid=" + CStr(m_intFolderID), False)
 
         Catch objE As Exception
             LogError(objE)
@@ -113,7 +114,7 @@ Public Class CreateFolder
         Else
             btnCreate.Attributes.Add("onclick", "reloadtv();")
         End If
-        lblloc.Text = GetFileLocation(m_intFolderID)
+        lblloc.Text = Server.HtmlEncode(GetFileLocation(m_intFolderID))
     End Sub
     Private Function getTotalFolderCount() As Integer
         Dim objda As New DataAccess

@@ -95,7 +95,7 @@ Public Class CreateWorkPath
     Private Sub FillAllUsers()
         Dim objRdr As OleDbDataReader
         Dim strquery As String
-        strquery = "select rid,cfirstname,clastname from users where cworkspaces like '%" & CStr(m_intWorkspace) & "%' and not cemail = 'admin'"
+        strquery = "select rid,cfirstname,clastname from users where ';' & cworkspaces & ';' like '%;" & CStr(m_intWorkspace) & ";%' and not cemail = 'admin'"
         objda = New DataAccess
         Try
             objRdr = objda.GetDataReader(strquery)
@@ -106,7 +106,7 @@ Public Class CreateWorkPath
         Catch objE As Exception
             LogError(objE)
         Finally
-            objRdr.Close()
+            If Not objRdr Is Nothing Then objRdr.Close()
             objda = Nothing
         End Try
     End Sub
@@ -153,10 +153,10 @@ Public Class CreateWorkPath
             Dim arrUsers As Array = strSelected.Split(",")
             strquery = "Insert into WorkFlow (kfile,iVer,cDesc,kstatus,cUsers,kNextAssignee,bViewOnly,iDueDate,cPriority,ctype) values (" & CStr(m_intFileID) & "," & CStr(m_intVer) & ",'" & Replace(txtDesc.Text, "'", "''") & "'," & CStr(4) & ",'" & strSelected & "'," & arrUsers(0) & "," & intAssignee & "," & GetDatePickerVal() & ",'" & Replace(cmbPriority.SelectedValue, "'", "''") & "','" & strAction & "' )"
             objda.ExecuteQuery(strquery)
-            Dim intkWorkFlow As Integer = objda.ExecuteScaler("Select max(rid) from WorkFlow")
+            Dim intkWorkFlow As Integer = objda.ExecuteScaler("Select max(rid) from WorkFlow where kFile = ? and cUsers = ?", m_intFileID, strSelected)
             SaveWorkPathHistory(intkWorkFlow)
         Catch objE As Exception
-            LogError(objE)
+            Throw
         Finally
             objda = Nothing
         End Try
@@ -194,10 +194,14 @@ Public Class CreateWorkPath
         For lpLmnt = 0 To lstSelUsers.Items.Count - 1
             strUsers = strUsers & lstSelUsers.Items(lpLmnt).Value & ","
         Next
+        If strUsers = "" Then
+            lblmsg.Text = "Atleast one item must be selected"
+            Exit Sub
+        End If
         strUsers = strUsers.Remove(strUsers.LastIndexOfAny(","), 1)
-        SaveWorkPath(strUsers)
-        lblmsg.Text = "Task Created Successfully"
         Try
+            SaveWorkPath(strUsers)
+            lblmsg.Text = "Task Created Successfully"
             CreateWorkpathEmail(strUsers)
         Catch objE As Exception
             LogError(objE)

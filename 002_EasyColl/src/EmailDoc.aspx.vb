@@ -31,7 +31,7 @@ Public Class EmailDoc
         'Put user code to initialize the page here
         btnsubmit.Attributes.Add("OnClick", "return submitForm();")
         Me.ViewState.Add("fileid", Request.QueryString("FileID"))
-        lblfilename.Text = GetFileName(Request.QueryString("FileID"))
+        lblfilename.Text = Server.HtmlEncode(GetFileName(Request.QueryString("FileID")))
         If CDbl(Request.QueryString("Ver")) = 0 Then
             Me.ViewState.Add("ver", 1)
         Else

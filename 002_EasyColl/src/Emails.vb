@@ -8,7 +8,7 @@ Module Emails
     Public Sub FileUploadEmail(ByVal intWSID As Integer, ByVal FileName As String, Optional ByVal isVer As Boolean = False)
         Dim objdatareader As OleDbDataReader
         Dim strTo As String
-        Dim strsql As String = "SELECT rid,cEmail from users where cworkspaces like '%" & intWSID & "%'"
+        Dim strsql As String = "SELECT rid,cEmail from users where ';' & cworkspaces & ';' like '%;" & intWSID & ";%'"
         Dim objDataAccess As New DataAccess
         Try
             objdatareader = objDataAccess.GetDataReader(strsql)
@@ -19,7 +19,7 @@ Module Emails
         Catch ex As Exception
             LogError(ex)
         Finally
-            objdatareader.Close()
+            If Not objdatareader Is Nothing Then objdatareader.Close()
             objDataAccess = Nothing
         End Try
         Dim em As EmailCom
@@ -99,6 +99,7 @@ Module Emails
             em.MailSubject = "Account activation"
             em.SendMail()
         Catch ex As Exception
+            LogError(ex)
         Finally
             em = Nothing
         End Try
@@ -118,7 +119,7 @@ Module Emails
         Catch ex As Exception
             LogError(ex)
         Finally
-            objdatareader.Close()
+            If Not objdatareader Is Nothing Then objdatareader.Close()
             objDataAccess = Nothing
         End Try
         Dim strMsg As String
@@ -173,10 +174,10 @@ Module Emails
                     Web.Mail.SmtpMail.SmtpServer = m_smtpServer
                     Web.Mail.SmtpMail.Send(oMessage) 'send mail
                 Catch ex As HttpException
-                    Throw New HttpException()
+                    Throw
                 End Try
             Catch ex As Exception
-                Throw New Exception()
+                Throw
             End Try
         End Sub
 

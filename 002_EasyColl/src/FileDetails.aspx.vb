@@ -60,11 +60,11 @@ Public Class FileDetails
             dr = dadb.GetDataReader(strSQL)
             While dr.Read
                 phFileicon.Text = "<img src=""" & General.GetFileIcon(dr("cname")) & """>"
-                lnkfile.Text = dr("cname")
+                lnkfile.Text = Server.HtmlEncode(dr("cname"))
                 lblver.Text = dr("iver")
                 ViewState.Add("Ver", dr("iver"))
                 lbldate.Text = General.GetDateTime(dr("iDate"), dr("iTime"))
-                lbldesc.Text = dr("cdesc")
+                lbldesc.Text = Server.HtmlEncode(CFN(dr("cdesc")))
                 lblloc.Text = "\" & General.GetFileLocation(dr("kfolder"))
                 lblhist.Text = "<a href=""FileHistory.aspx?fileid=" & dr("rid") & """>View History</a>"
                 If Not dr("kuser") = Session("UserID") Then btnlock.Enabled = False
@@ -88,7 +88,7 @@ Public Class FileDetails
         Catch ex As Exception
             LogError(ex)
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             dadb = Nothing
         End Try
     End Sub

@@ -52,7 +52,7 @@ Public Class FileHistory
                 Dim tcAction As New TableCell
                 Dim tcdwver As New TableCell
 
-                tcUsers.Text = dr("cUsername")
+                tcUsers.Text = Server.HtmlEncode(dr("cUsername"))
                 tcDate.Text = General.GetDateTime(dr("idate"), dr("itime"))
                 tcver.Text = dr("iVer")
                 tcAction.Text = dr("actionname")
@@ -73,7 +73,7 @@ Public Class FileHistory
         Catch ex As Exception
             LogError(ex)
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             dadb = Nothing
         End Try
     End Sub

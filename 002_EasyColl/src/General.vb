@@ -231,7 +231,9 @@ Module General
                     While dt3.Read = True
                         strFolderName = dt3("cName") & "\" & strFolderName
                     End While
+                    dt3.Close()
                 End While
+                dt2.Close()
             End While
             If Not dt1.IsClosed Then
                 dt1.Close()
@@ -409,9 +411,9 @@ Module General
                 doc.DocumentElement.AppendChild(root)
 
                 root.InnerXml = "<time>" & Now() & "</time>" & _
-                                "<message>" & ex.Message & "</message>" & _
-                                "<source>" & ex.Source & "</source>" & _
-                                "<trace>" & ex.StackTrace & "</trace>"
+                                "<message>" & Security.SecurityElement.Escape(ex.Message) & "</message>" & _
+                                "<source>" & Security.SecurityElement.Escape(ex.Source) & "</source>" & _
+                                "<trace>" & Security.SecurityElement.Escape(ex.StackTrace) & "</trace>"
 
                 ' The whole document is rewritten on each error, so the save cost grows with the
                 ' size of the day's log.

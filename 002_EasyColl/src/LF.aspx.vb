@@ -47,7 +47,7 @@ Public Class ListUsers
             m_intFolderID = Request.QueryString("folderid")
 
             If m_intFolderID <> Nothing Then
-                lblpath.Text = "<img src=""images/folder.gif"">&nbsp;\" & GetFileLocation(m_intFolderID)
+                lblpath.Text = "<img src=""images/folder.gif"">&nbsp;\" & Server.HtmlEncode(GetFileLocation(m_intFolderID))
             Else
                 lblpath.Text = "\(root)"
             End If
@@ -137,16 +137,16 @@ Public Class ListUsers
 
                 If dr.Item("type") = "D" Then
                     fcell.Text = "<img src=""images/folder.gif"">&nbsp;<font color=""#ff6633""> <a href=""ListFiles.aspx?folderid=" & dr.Item("rid") & """>" & _
-                        dr.Item("cname") & "</a></font>"
+                        Server.HtmlEncode(dr.Item("cname")) & "</a></font>"
                 Else
-                    fcell.Text = "<img src=""" & GetFileIcon(dr.Item("cname")) & """>&nbsp;<a href=""FileDetails.aspx?fileid=" & dr.Item("rid") & """>" & dr.Item("cname") & _
+                    fcell.Text = "<img src=""" & GetFileIcon(dr.Item("cname")) & """>&nbsp;<a href=""FileDetails.aspx?fileid=" & dr.Item("rid") & """>" & Server.HtmlEncode(dr.Item("cname")) & _
                         "</a>&nbsp;" & GetCommentIcon(dr.Item("rid"))
                 End If
 
                 fcell.HorizontalAlign = HorizontalAlign.Left
-                cdesc.Text = LimitChars(CFN(dr.Item("cDesc"), ""), 7)
+                cdesc.Text = Server.HtmlEncode(LimitChars(CFN(dr.Item("cDesc"), ""), 7))
                 idate.Text = GetDateTime(CFN(dr.Item("idate"), ""), CFN(dr.Item("itime"), ""))
-                cuser.Text = CFN(dr.Item("cUserName"), "")
+                cuser.Text = Server.HtmlEncode(CFN(dr.Item("cUserName"), ""))
 
                 If dr.Item("type") = "D" Then
                     ihist.Text = ""
@@ -170,7 +170,7 @@ Public Class ListUsers
             LogError(ex)
 
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             da = Nothing
 
         End Try
@@ -249,6 +249,7 @@ Public Class ListUsers
                                         "\" & GetFileLocation(CInt(dr.Item("kfolder"))) & "\" & _
                                          intFileID & "_" & dr.Item("idate") & dr.Item("iTime")
                 End While
+                dr.Close()
 
                 objDIR = New DirectoryInfo(DiskPath(strFileLoc))
                 objDIR.Delete(True)
@@ -261,7 +262,8 @@ Public Class ListUsers
                 da.ExecuteQuery(strsqlFile)
 
             Catch ex As Exception
-
+                LogError(ex)
+                lblmsg.Text = "Failed to delete file"
             Finally
                 da = Nothing
 
@@ -330,7 +332,7 @@ Public Class ListUsers
 
             If Not IsNothing(Request.Form("chkrow")) Then
 
-                id = Request.Form("chkrow").Split("_")
+                id = Request.Form("chkrow").Split("_"c, ","c)
 
                 If (id(0) = "D") Then
                     Response.Redirect("UploadFile.aspx?folderid=" & id(1))
@@ -370,6 +372,11 @@ Public Class ListUsers
                 For i = 0 To UBound(strval)
                     str = strval(i)
                     id = str.Split("_")
+                    If strType <> Nothing And strType <> id(0) Then
+                        lblmsg.Text = "Folders and files can not be moved together"
+                        Call ListFiles(CInt(Me.ViewState("FolderID")))
+                        Exit Sub
+                    End If
                     If id(0) = "D" Then
                         strType = "D"
                         strPassval += id(1) & ","
@@ -412,7 +419,7 @@ Public Class ListUsers
         Else
 
             Dim id As Array
-            id = Request.Form("chkrow").Split("_")
+            id = Request.Form("chkrow").Split("_"c, ","c)
 
             If id(0) = "F" Then
 
@@ -438,7 +445,7 @@ Public Class ListUsers
         Else
 
             Dim id As Array
-            id = Request.Form("chkrow").Split("_")
+            id = Request.Form("chkrow").Split("_"c, ","c)
 
             If id(0) = "F" Then
 
@@ -492,7 +499,7 @@ Public Class ListUsers
         Else
 
             Dim id As Array
-            id = Request.Form("chkrow").Split("_")
+            id = Request.Form("chkrow").Split("_"c, ","c)
 
             If id(0) = "F" Then
 

@@ -42,16 +42,16 @@ Public Class Left
             Dim XmlString As String
             XmlString = "<MsdnToc>"
             While dr.Read
-                XmlString = XmlString & "<MTN title=""" & dr.Item("cname") & """ key=""" & dr.Item("rid") & """ > "
+                XmlString = XmlString & "<MTN title=""" & Server.HtmlEncode(dr.Item("cname")) & """ key=""" & dr.Item("rid") & """ > "
 
                 Dim drr As OleDb.OleDbDataReader
                 drr = dbAccess.GetDataReader("select rid,cName,kParent from folders where kparent =" & dr.Item("rid"))
                 While drr.Read
-                    XmlString = XmlString & "<MTN title=""" & drr.Item("cname") & """ key=""" & drr.Item("rid") & """ > "
+                    XmlString = XmlString & "<MTN title=""" & Server.HtmlEncode(drr.Item("cname")) & """ key=""" & drr.Item("rid") & """ > "
                     Dim drr1 As OleDb.OleDbDataReader
                     drr1 = dbAccess.GetDataReader("select rid,cName,kParent from folders where kparent =" & drr.Item("rid"))
                     While drr1.Read
-                        XmlString = XmlString & "<MTN title=""" & drr1.Item("cname") & """ key=""" & drr1.Item("rid") & """ ></MTN> "
+                        XmlString = XmlString & "<MTN title=""" & Server.HtmlEncode(drr1.Item("cname")) & """ key=""" & drr1.Item("rid") & """ ></MTN> "
 
                     End While
                     drr1.Close()
@@ -70,7 +70,7 @@ Public Class Left
         Catch ex As Exception
             LogError(ex)
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             dbAccess = Nothing
         End Try
     End Sub

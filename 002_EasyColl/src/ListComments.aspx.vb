@@ -35,7 +35,7 @@ Public Class ListComments
         intVer = Request.QueryString("Ver")
         intUserID = Session("UserID")
         ListComment(intFileID, intVer)
-        lblfilename.Text = GetFileName(intFileID)
+        lblfilename.Text = Server.HtmlEncode(GetFileName(intFileID))
     End Sub
 
     Private Sub ListComment(ByVal intFileID As Integer, ByVal intVer As Integer)
@@ -69,9 +69,9 @@ Public Class ListComments
                 tdMsg = New TableCell
                 tdDate = New TableCell
                 tdFrom = New TableCell
-                tdMsg.Text = CStr(dr("cMessage"))
+                tdMsg.Text = Server.HtmlEncode(CStr(dr("cMessage")))
                 tdDate.Text = GetDateTime(CStr(dr("idate")), CStr(dr("itime")))
-                tdFrom.Text = CStr(dr("cusername"))
+                tdFrom.Text = Server.HtmlEncode(CStr(dr("cusername")))
                 trCml.Cells.Add(tdMsg)
                 trCml.Cells.Add(tdDate)
                 trCml.Cells.Add(tdFrom)
@@ -80,7 +80,7 @@ Public Class ListComments
         Catch ex As Exception
             LogError(ex)
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             dbAccess = Nothing
         End Try
     End Sub

@@ -65,13 +65,13 @@ Public Class MoveItem
 
     Private Sub btnMove_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnMove.Click
 
+        lblmsg.Text = "Items Moved Successfully"
+
         If chrType = "D" Then
             MoveFolder(strSelectedIDs)
         ElseIf chrType = "F" Then
             MoveFile(strSelectedIDs, CType(Request.QueryString("pfolder"), Integer))
         End If
-
-        lblmsg.Text = "Items Moved Successfully"
     End Sub
 
     Private Sub fillSelected()
@@ -86,7 +86,7 @@ Public Class MoveItem
 
                     Dim r As New TableRow()
                     Dim c1 As New TableCell()
-                    c1.Text = "<img src=""images\folder.gif"">&nbsp;" & tdr("cname")
+                    c1.Text = "<img src=""images\folder.gif"">&nbsp;" & Server.HtmlEncode(tdr("cname"))
                     r.Cells.Add(c1)
 
                     tblsel.Rows.Add(r)
@@ -108,7 +108,7 @@ Public Class MoveItem
 
                     Dim r As New TableRow()
                     Dim c1 As New TableCell()
-                    c1.Text = "<img src=""" & General.GetFileIcon(tdr("cname")) & """>&nbsp;" & tdr("cname")
+                    c1.Text = "<img src=""" & General.GetFileIcon(tdr("cname")) & """>&nbsp;" & Server.HtmlEncode(tdr("cname"))
                     r.Cells.Add(c1)
 
                     tblsel.Rows.Add(r)
@@ -170,12 +170,14 @@ Public Class MoveItem
                     End If
 
                 End While
+                tdr.Close()
             Next
 
             Sql = "Update Files set kFolder = " & targetdir.SelectedValue & " where rid in (" & strSelectedIDs & ")"
             da.ExecuteQuery(Sql)
         Catch exp As Exception
-
+            General.LogError(exp)
+            lblmsg.Text = "Failed to move items"
         Finally
             da = Nothing
         End Try
@@ -221,7 +223,8 @@ Public Class MoveItem
             da.ExecuteQuery(Sql)
 
         Catch exp As Exception
-
+            General.LogError(exp)
+            lblmsg.Text = "Failed to move items"
         Finally
             da = Nothing
         End Try

@@ -41,7 +41,7 @@ Public Class PostComments
             ViewState.Add("Version", Request.QueryString("Ver"))
 
             btnsubmit.Attributes.Add("OnClick", "return submitForm();")
-            lblfilename.Text = General.GetFileName(Request.QueryString("FileID"))
+            lblfilename.Text = Server.HtmlEncode(General.GetFileName(Request.QueryString("FileID")))
         End If
 
     End Sub

@@ -63,12 +63,12 @@ Public Class Register
             objda = New DataAccess
             Str = "Insert into users(cemail,cpwd,cfirstname,clastname,cWorkspaces,kstatus,kroles) values (" & strValues & ",1,2)"
             objda.ExecuteQuery(Str)
+            lblmsg.Text = "Account Created Successfully,<br>Please try login when you receive activation email from system administrator."
         Catch ErrEx
             Response.Write(ErrEx.Message)
         Finally
             objda = Nothing
         End Try
-        lblmsg.Text = "Account Created Successfully,<br>Please try login when you receive activation email from system administrator."
     End Sub
 
     Private Sub btnsubmit_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnsubmit.ServerClick

@@ -61,7 +61,7 @@ Public Class Search
                 objRow2.Cells.Add(objCell1)
                 objCell2.Text = Server.HtmlEncode(Convert.ToString(objReader("cdesc")))
                 objRow3.Cells.Add(objCell2)
-                objCell3.Text = "Location: <font color=green>" & GetFileLocation(objReader("kFolder")) & "</font> - <a href=ListFiles.aspx?folderid=" & objReader("kFolder") & ">Open Folder</a>"
+                objCell3.Text = "Location: <font color=green>" & Server.HtmlEncode(GetFileLocation(objReader("kFolder"))) & "</font> - <a href=ListFiles.aspx?folderid=" & objReader("kFolder") & ">Open Folder</a>"
                 objRow4.Cells.Add(objCell3)
                 tblResult.Rows.Add(objRow1)
                 tblResult.Rows.Add(objRow2)
@@ -75,7 +75,7 @@ Public Class Search
             LogError(ex)
         Finally
 
-            objReader.Close()
+            If Not objReader Is Nothing Then objReader.Close()
             objData = Nothing
         End Try
 

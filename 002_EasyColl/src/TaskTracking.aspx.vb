@@ -82,27 +82,31 @@ Public Class TaskTracking
         Catch ex As Exception
             LogError(ex)
         Finally
-            objReader.Close()
+            If Not objReader Is Nothing Then objReader.Close()
             objData = Nothing
         End Try
     End Sub
 
     Private Sub btnArch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnArch.Click
-        Dim intrid As Integer = CInt(Request.Form("chkrow"))
         Dim objDa As New DataAccess
-        objDa.ExecuteQuery("Update WorkFlow set kstatus = 10 where rid = " & intrid)
-        Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intrid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",14,'Archived'," & GetNumDate() & ",'" & GetNumTime() & "')"
-        objDa.ExecuteQuery(strSQL)
+        For Each strRid As String In Split(Request.Form("chkrow"), ",")
+            Dim intrid As Integer = Val(strRid)
+            objDa.ExecuteQuery("Update WorkFlow set kstatus = 10 where rid = " & intrid)
+            Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intrid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",14,'Archived'," & GetNumDate() & ",'" & GetNumTime() & "')"
+            objDa.ExecuteQuery(strSQL)
+        Next
         objDa = Nothing
         Response.Redirect("TaskTracking.aspx")
     End Sub
 
     Private Sub btnCancelled_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancelled.Click
-        Dim intRid As Integer = CInt(Request.Form("chkrow"))
         Dim objDa As New DataAccess
-        objDa.ExecuteQuery("Update WorkFlow set kstatus = 6 where rid = " & intRid)
-        Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intRid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",13,'Cancelled'," & GetNumDate() & ",'" & GetNumTime() & "')"
-        objDa.ExecuteQuery(strSQL)
+        For Each strRid As String In Split(Request.Form("chkrow"), ",")
+            Dim intRid As Integer = Val(strRid)
+            objDa.ExecuteQuery("Update WorkFlow set kstatus = 6 where rid = " & intRid)
+            Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intRid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",13,'Cancelled'," & GetNumDate() & ",'" & GetNumTime() & "')"
+            objDa.ExecuteQuery(strSQL)
+        Next
         objDa = Nothing
         Response.Redirect("TaskTracking.aspx")
     End Sub

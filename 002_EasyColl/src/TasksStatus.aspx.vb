@@ -78,7 +78,7 @@ Public Class TasksStatus
         Catch ex As Exception
             LogError(ex)
         Finally
-            objreader.Close()
+            If Not objreader Is Nothing Then objreader.Close()
             objda = Nothing
         End Try
     End Sub

@@ -34,8 +34,8 @@ Public Class Top2
                         "where kstatus = " & 4 & ") order by rid asc")
 
         lbluser.Text = "<a target=""mainframe"" href=""UserProfile.aspx?userid=" & Session("UserID") & """>" _
-        & EasyColl.General.GetUserName(HttpContext.Current.Session("UserID")) & "</a>"
-        lblws.Text = EasyColl.General.GetWorkspaceName(HttpContext.Current.Session("WSID"))
+        & Server.HtmlEncode(EasyColl.General.GetUserName(HttpContext.Current.Session("UserID"))) & "</a>"
+        lblws.Text = Server.HtmlEncode(EasyColl.General.GetWorkspaceName(HttpContext.Current.Session("WSID")))
         oDa = Nothing
     End Sub
 

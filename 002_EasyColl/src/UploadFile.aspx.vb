@@ -45,7 +45,7 @@ Public Class UploadFile
         m_FolderID = Request.QueryString("folderid")
         Me.ViewState.Add("FolderID", m_FolderID)
         m_iVer = Request.QueryString("ver")
-        lblloc.Text = EasyColl.General.GetFileLocation(m_FolderID)
+        lblloc.Text = Server.HtmlEncode(EasyColl.General.GetFileLocation(m_FolderID))
         If m_iVer > 0 Then
             txtDesc.Enabled = False
             chkAllowVer.Disabled = True
@@ -63,6 +63,7 @@ Public Class UploadFile
             SaveData()
         Catch ex As Exception
             EasyColl.General.LogError(ex)
+            lblmsg.Text = "Failed to upload file"
         End Try
     End Sub
     Private Function CheckName(ByVal strName) As Boolean
@@ -79,7 +80,7 @@ Public Class UploadFile
     Private Sub SaveData()
 
 		Dim iVer As Integer = 1
-		Dim strFile As String = uploadfile.PostedFile.FileName.Substring(uploadfile.PostedFile.FileName.LastIndexOfAny("\") + 1)
+		Dim strFile As String = uploadfile.PostedFile.FileName.Substring(uploadfile.PostedFile.FileName.LastIndexOfAny("\/") + 1)
         Dim iFileID As Integer ' Fileid
 		Dim strUploadPath As String ' Physical Path 
 		Dim strFin As String
@@ -102,7 +103,7 @@ Public Class UploadFile
                 Exit Sub
 			End Try
 			' Look for identity 
-			iFileID = oDa.ExecuteScaler("Select max(rid) from Files")
+			iFileID = oDa.ExecuteScaler("Select max(rid) from Files where cName = ? and kFolder = ? and kWorkspace = ?", strFile, m_FolderID, Session("WSID"))
 		Else
 			oDa = New DataAccess()
 			iFileID = m_FileID
@@ -152,6 +153,8 @@ Public Class UploadFile
             End If
 
         Catch Ex As Exception
+            ' A failed notice leaves the stored file in place; a failed save goes back to the page.
+            If Not System.IO.File.Exists(DiskPath(strPath & "\" & strFileName)) Then Throw
             EasyColl.General.LogError(Ex)
         Finally
 

@@ -30,6 +30,8 @@ Public Class UserProfile
 
 #End Region
 
+    Private m_strPwd As String
+
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim dtrGrp As OleDb.OleDbDataReader
@@ -53,7 +55,7 @@ Public Class UserProfile
                     txtlname.Text = dtrGrp("clastname")
                     txtemail.Text = dtrGrp("cemail")
                 End If
-                Me.ViewState.Add("pwd", dtrGrp("cpwd"))
+                m_strPwd = dtrGrp("cpwd")
             End While
         Catch ex As Exception
             EasyColl.General.LogError(ex)
@@ -71,7 +73,7 @@ Public Class UserProfile
                 lblmsg.Text = "Password fields can not be left blank."
                 Exit Sub
             End If
-            If Not (Trim(txtoldpwd.Text) = Me.ViewState("pwd")) Then
+            If Not (Trim(txtoldpwd.Text) = m_strPwd) Then
                 lblmsg.Text = "Your old password is incorrect."
                 Exit Sub
             End If

@@ -39,7 +39,7 @@ Public Class ViewWorkFlow
         & " FROM WorkFlow INNER JOIN WorkFlowHistory ON WorkFlow.RID = WorkFlowHistory.kWorkFlow" _
         & " WHERE(WorkFlow.kNextAssignee = " & m_intUserID & " And WorkFlowHistory.kAction = 10 and Workflow.kstatus not in (5,6,10) And Workflowhistory.kWorkspace =" & Session("WSID") & ") " _
         & " union select  WorkFlow.RID, WorkFlow.kFile, WorkFlow.cDesc, WorkFlow.cPriority,WorkFlow.iDueDate, WorkFlow.kNextAssignee from workflow where " _
-        & " Workflow.kstatus not in (5,6,10) and workflow.cusers like '%" & m_intUserID & "%' and workflow.ctype = 'wt' " _
+        & " Workflow.kstatus not in (5,6,10) and ',' & workflow.cusers & ',' like '%," & m_intUserID & ",%' and workflow.ctype = 'wt' " _
         & " and " & m_intUserID & " not in (select kusers from workflowhistory where kworkflow = workflow.rid)"
 
         Try
@@ -62,8 +62,8 @@ Public Class ViewWorkFlow
                 Dim curC As New TableCell
 
                 curax.Text = dr("cPriority")
-                cura.Text = General.getTaskOwner(dr("rid"))
-                curai.Text = "<a href=""ViewWorkFlowDetails.aspx?RID=" & dr("rid") & """>" & General.LimitChars(dr("cDesc"), 40) & "</a>"
+                cura.Text = Server.HtmlEncode(General.getTaskOwner(dr("rid")))
+                curai.Text = "<a href=""ViewWorkFlowDetails.aspx?RID=" & dr("rid") & """>" & Server.HtmlEncode(General.LimitChars(dr("cDesc"), 40)) & "</a>"
                 curB.Text = General.GetDateTime(dr("iDueDate"), "")
                 curC.Text = "<a href=""WFHistory.aspx?rid=" & dr("rid") & """>" & "Show" & "</a>"
 
@@ -79,7 +79,7 @@ Public Class ViewWorkFlow
         Catch ex As Exception
             General.LogError(ex)
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             objda = Nothing
         End Try
     End Sub

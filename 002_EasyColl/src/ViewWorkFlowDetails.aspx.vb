@@ -46,7 +46,7 @@ Public Class ViewWorkFlowDetails
                     Me.lblprio.Text = dr1("cPriority")
 
                     Me.lbldoc.Text = "<img src=""" & General.GetFileIcon(General.GetFileName(dr1("kFile"))) & """> " & _
-                    "<a href=""FileDetails.aspx?fileid=" & dr1("kfile") & "&from=task"">" & General.GetFileName(dr1("kfile")) & "</a>"
+                    "<a href=""FileDetails.aspx?fileid=" & dr1("kfile") & "&from=task"">" & Server.HtmlEncode(General.GetFileName(dr1("kfile"))) & "</a>"
 
                     Me.txtdesc.Text = dr1("cDesc")
 
@@ -88,11 +88,16 @@ Public Class ViewWorkFlowDetails
                         lblchknext.Enabled = False
                         btnrevert.Enabled = False
                     End If
+                    ' Only the current assignee, or any user of a work task, forwards or reverts it.
+                    If dr1("kNextAssignee") <> Session("UserID") And Not (dr1("ctype") = "wt" And Array.IndexOf(Split(dr1("cusers"), ","), CStr(Session("UserID"))) >= 0) Then
+                        btnApprove.Enabled = False
+                        btnrevert.Enabled = False
+                    End If
                 End While
             Catch ex As Exception
                 General.LogError(ex)
             Finally
-                dr1.Close()
+                If Not dr1 Is Nothing Then dr1.Close()
                 objda = Nothing
             End Try
 
@@ -106,6 +111,7 @@ Public Class ViewWorkFlowDetails
     End Sub
 
     Private Sub btnApprove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApprove.Click
+        If Not btnApprove.Enabled Then Exit Sub
         Dim objda As New DataAccess
         Dim sql As String
         If Me.cmbNext.SelectedValue = 0 Then
@@ -125,6 +131,7 @@ Public Class ViewWorkFlowDetails
     End Sub
 
     Private Sub btnrevert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnrevert.Click
+        If Not btnrevert.Enabled Then Exit Sub
         Dim objda As New DataAccess
         Dim sql As String
 

@@ -58,11 +58,11 @@ Public Class WFHistory
                 Dim curC As New TableCell
                 Dim curD As New TableCell
 
-                cura.Text = dr("cusername")
+                cura.Text = Server.HtmlEncode(CFN(dr("cusername")))
                 curB.Text = General.GetDateTime(dr("idate"), dr("itime"))
                 curC.Text = dr("cname")
 
-                curD.Text = dr("cComments")
+                curD.Text = Server.HtmlEncode(CFN(dr("cComments")))
 
                 'now adding 4 cells in the row
                 tr.Cells.Add(cura)
@@ -76,7 +76,7 @@ Public Class WFHistory
         Catch ex As Exception
             General.LogError(ex)
         Finally
-            dr.Close()
+            If Not dr Is Nothing Then dr.Close()
             objda = Nothing
         End Try
 

@@ -30,9 +30,10 @@ Public Class CreateWorkspace
             Dim sql As String = "Insert into WorkSpaces (cName,cDesc) values('" & Replace(txtname.Text, "'", "''") & "','" & Replace(txtDesc.Text, "'", "''") & "')"
             odw.ExecuteQuery(sql)
             odw = Nothing
-            Response.Redirect("Listworkspace.aspx")
+            Response.Redirect("Listworkspace.aspx", False)
         Catch ex As Exception
             LogError(ex)
+            lblmsg.Text = "Failed to create workspace"
         Finally
             odw = Nothing
         End Try

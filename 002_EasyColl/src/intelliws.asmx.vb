@@ -137,7 +137,7 @@ Public Class intelliws
             Dim intUID As Integer
             Dim sqlstr As String
             Dim strFullPath As String
-            intUID = CInt(dbAccess.ExecuteScaler("Select max(rid) from Files"))
+            intUID = CInt(dbAccess.ExecuteScaler("Select max(rid) from Files where cName = ? and kFolder = ? and kWorkspace = ?", strName, m_Folder, m_WS))
             Me.m_date = GetNumDate()
             Me.m_time = GetNumTime()
             sqlstr = "Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(" & intUID & "," & intVer & "," & m_User & "," & CInt(1) & "," & m_date & ",'" & m_time & "')"
@@ -172,9 +172,10 @@ Public Class intelliws
             myBinaryWriter.Write(m_ofile)
         Catch ex As Exception
             LogError(ex)
+            Throw
         Finally
-            osfile = Nothing
-            myBinaryWriter.Close()
+            If Not myBinaryWriter Is Nothing Then myBinaryWriter.Close()
+            If Not osfile Is Nothing Then osfile.Close()
         End Try
     End Sub
 

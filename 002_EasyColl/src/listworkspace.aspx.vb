@@ -23,7 +23,9 @@ Public Class ListWorkSpace
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If Not IsNothing(Request.QueryString().Item("delrid")) Then
+        ' The delete links carry a key of this session, so a link made elsewhere deletes nothing.
+        If Session("delkey") Is Nothing Then Session("delkey") = Guid.NewGuid().ToString("N")
+        If Not IsNothing(Request.QueryString().Item("delrid")) AndAlso Request.QueryString("key") = Session("delkey") Then
             DeleteWorkspace(CInt(Request.QueryString().Item("delrid")))
         End If
         Dim WSDR As OleDb.OleDbDataReader
@@ -51,7 +53,7 @@ Public Class ListWorkSpace
                 tc1.Text = "<input type=""checkbox"" name=""chkrow"" class=""chkbox"" value=" & WSDR.Item("rid") & ">"
                 tc2.Text = Server.HtmlEncode(CStr(CFN(WSDR.Item("cname"), "")))
                 tc3.Text = Server.HtmlEncode(CStr(CFN(WSDR.Item("cdesc"), "")))
-                tc4.Text = "<a href=""ListWorkspace.aspx?delrid=" & WSDR.Item("rid") & """>Delete</a>"
+                tc4.Text = "<a href=""ListWorkspace.aspx?delrid=" & WSDR.Item("rid") & "&key=" & Session("delkey") & """>Delete</a>"
 
 
                 tr.Cells.Add(tc1)

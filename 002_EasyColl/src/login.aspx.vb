@@ -53,7 +53,7 @@ Public Class Login
             Catch ex As Exception
                 LogError(ex)
             Finally
-                d.Close()
+                If Not d Is Nothing Then d.Close()
                 objdata = Nothing
             End Try
         End If
@@ -65,6 +65,8 @@ Public Class Login
         End If
     End Sub
 
+    Private m_intUser, m_intRole As Integer
+
     Private Function AuthenticateUser(ByVal strUsername As String, ByVal strPassword As String) As Boolean
         Dim objdata As New DataAccess
         Dim d As OleDb.OleDbDataReader
@@ -75,19 +77,19 @@ Public Class Login
         d = objdata.GetDataReader(sql)
         Dim gotData As String
 
-        While d.Read
-            gotData = d("cemail")
-            pass = d("cpwd")
-            perm = CFN(d("cpermissions"), 0)
-            roles = d("cworkspaces")
-            Status = d("kstatus")
-            Session.Add("UserID", d("rid"))
-            Session.Add("RoleID", d("kRoles"))
-            Session.Add("WSID", cmbWS.SelectedValue)
-            Session.Add("cPerm", perm)
-            LogUser(d("rid"), CInt(cmbWS.SelectedValue))
-        End While
-        d.Close()
+        Try
+            While d.Read
+                gotData = d("cemail")
+                pass = d("cpwd")
+                perm = CFN(d("cpermissions"), 0)
+                roles = d("cworkspaces")
+                Status = d("kstatus")
+                m_intUser = d("rid")
+                m_intRole = d("kRoles")
+            End While
+        Finally
+            d.Close()
+        End Try
 
         If gotData = "" Or Status = 1 Or Status = 9 Then
             Return False
@@ -121,6 +123,12 @@ Public Class Login
     End Sub
 
     Private Sub AuthorizeUser(ByVal username As String, ByVal userdata As String, ByVal IsRoleBased As Boolean)
+        ' The session and the login record are made only once the user is let in.
+        Session.Add("UserID", m_intUser)
+        Session.Add("RoleID", m_intRole)
+        Session.Add("WSID", cmbWS.SelectedValue)
+        Session.Add("cPerm", userdata)
+        LogUser(m_intUser, CInt(cmbWS.SelectedValue))
         If IsRoleBased Then
             ' Create a new ticket used for authentication
             Dim objTicket As New FormsAuthenticationTicket(1, username, Date.Now, Date.Now.AddHours(2), False, userdata)

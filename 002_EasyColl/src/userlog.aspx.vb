@@ -39,7 +39,7 @@ Public Class viewlog
                 LogError(ex)
             Finally
                 objda = Nothing
-                objdr.Close()
+                If Not objdr Is Nothing Then objdr.Close()
             End Try
 
         End If
@@ -73,10 +73,10 @@ Public Class viewlog
                 tblCell_Email = New TableCell
                 tblCell_Date = New TableCell
                 tblCell_WSName = New TableCell
-                tblCell_userName.Text = objdr.Item("cusername")
-                tblCell_Email.Text = objdr.Item("cemail")
+                tblCell_userName.Text = Server.HtmlEncode(objdr.Item("cusername"))
+                tblCell_Email.Text = Server.HtmlEncode(objdr.Item("cemail"))
                 tblCell_Date.Text = GetDateTime(objdr.Item("idate"), objdr.Item("itime"))
-                tblCell_WSName.Text = objdr.Item("cname")
+                tblCell_WSName.Text = Server.HtmlEncode(objdr.Item("cname"))
                 tblr.Cells.Add(tblCell_userName)
                 tblr.Cells.Add(tblCell_Email)
                 tblr.Cells.Add(tblCell_Date)

@@ -39,7 +39,7 @@ namespace EasyColl{
 
 		}
 
-		public object ExecuteScaler(string strQuery)
+		public object ExecuteScaler(string strQuery, params object[] values)
 		{
 			OleDbCommand objcmd;
 
@@ -48,6 +48,8 @@ namespace EasyColl{
 				objconn =new OleDbConnection(strConnStr);
 				objconn.Open();
 				objcmd=new OleDbCommand(strQuery,objconn);
+				foreach (object value in values)
+					objcmd.Parameters.AddWithValue("?", value);
 				return objcmd.ExecuteScalar();
 			}
 			catch(OleDbException e)
@@ -105,6 +107,7 @@ namespace EasyColl{
 			}
 			catch(OleDbException e)
 			{
+				objconn.Close();
 				throw e.InnerException ?? e;
 			}
 			finally

@@ -39,7 +39,8 @@ Public Class AccountTests
         Dim email As String = LoginTests.AddUser(site, "frames1")
         Dim uid As String = site.Sql("SELECT RID FROM Users WHERE cEmail = '" & email & "';")
         site.Sql("INSERT INTO Folders (cName, kParent, kWorkspace) VALUES ('TreeTop1', 0, 1);" &
-                 "INSERT INTO Folders (cName, kParent, kWorkspace) VALUES ('TreeSub1', (SELECT RID FROM Folders WHERE cName = 'TreeTop1'), 1);")
+                 "INSERT INTO Folders (cName, kParent, kWorkspace) VALUES ('TreeSub1', (SELECT RID FROM Folders WHERE cName = 'TreeTop1'), 1);" &
+                 "INSERT INTO Folders (cName, kParent, kWorkspace) VALUES ('Tree & Top2', 0, 1);")
         Dim sub1 As String = site.Sql("SELECT RID FROM Folders WHERE cName = 'TreeSub1';")
         Dim b As Browser = LoginTests.LogIn(site, email, "pw")
         Assert.EndsWith("/index.aspx", b.Url.AbsolutePath, StringComparison.OrdinalIgnoreCase)
@@ -51,6 +52,7 @@ Public Class AccountTests
         Dim tree As String = b.GetPage("Left.aspx")
         Assert.Contains("TreeTop1", tree)
         Assert.Contains("TreeSub1", tree)
+        Assert.Contains(">Tree &amp; Top2<", tree)
         Assert.DoesNotContain("jumpToSource('", tree)
         Assert.Contains("<script>jumpToSource('" & sub1 & "');</script>", b.PostBack("tvmec", sub1))
         Assert.Contains("TreeSub1", b.Html)
@@ -82,6 +84,9 @@ Public Class AccountTests
         Next
         Assert.Equal("pw", site.Sql("SELECT cPwd FROM Users WHERE RID = " & uid & ";"))
         Assert.Contains("Profile updated successfully", b.Submit("txtoldpwd", "pw", "txtnewpwd", "new1", "txtconfpwd", "new1", "btnsave", "Save"))
+        ' the page's view state, which goes to the browser, holds no password
+        Dim state As String = Regex.Match(b.GetPage("UserProfile.aspx?userid=" & uid), "name=""__VIEWSTATE""[^>]*value=""([^""]+)""").Groups(1).Value
+        Assert.DoesNotContain("new1", Text.Encoding.UTF8.GetString(Convert.FromBase64String(state)))
         Assert.EndsWith("/index.aspx", LoginTests.LogIn(site, email, "new1").Url.AbsolutePath, StringComparison.OrdinalIgnoreCase)
         Assert.EndsWith("/login.aspx", LoginTests.LogIn(site, email, "pw").Url.AbsolutePath, StringComparison.OrdinalIgnoreCase)
     End Sub

@@ -93,8 +93,13 @@ Public Class AdminTests
         site.Sql("INSERT INTO Workspaces (cName) VALUES ('" & name & "full');" &
                  "INSERT INTO Files (cName, kFolder, kStatus, kWorkspace) VALUES ('a.txt', 0, 8, last_insert_rowid());")
         Dim full As String = site.Sql("SELECT RID FROM Workspaces WHERE cName = '" & name & "full';")
-        Assert.Contains("Workspace cannot be deleted. Workspace is not empty.", b.GetPage("ListWorkspace.aspx?delrid=" & full))
+        Dim list As String = b.GetPage("ListWorkspace.aspx")
+        Dim deleteLink = Function(rid As String) Regex.Match(list, "ListWorkspace.aspx\?delrid=" & rid & "&key=\w+").Value
+        ' a delete link made elsewhere carries no key of the admin's session
         b.GetPage("ListWorkspace.aspx?delrid=" & id)
+        Assert.Equal("1", site.Sql("SELECT count(*) FROM Workspaces WHERE RID = " & id & ";"))
+        Assert.Contains("Workspace cannot be deleted. Workspace is not empty.", b.GetPage(deleteLink(full)))
+        b.GetPage(deleteLink(id))
         Assert.Equal("0|1", site.Sql("SELECT count(*) FROM Workspaces WHERE RID = " & id & "; SELECT count(*) FROM Workspaces WHERE RID = " & full & ";").Replace(vbLf, "|"))
     End Sub
 
@@ -102,6 +107,9 @@ Public Class AdminTests
     Public Sub UserLogListsLoginsWithWorkspaceAndTime()
         Dim ws As String = "Log" & Guid.NewGuid().ToString("N").Substring(0, 8)
         site.Sql("INSERT INTO Workspaces (cName) VALUES ('" & ws & "');")
+        Dim email As String = LoginTests.AddUser(site, "log1")
+        site.Sql("UPDATE Users SET cLastName = 'Smith & Co' WHERE cEmail = '" & email & "';")
+        LoginTests.LogIn(site, email, "pw")
         Dim b As Browser = LoginTests.LogIn(site, "admin", "admin", site.Sql("SELECT RID FROM Workspaces WHERE cName = '" & ws & "';"))
         Dim stamp As String = site.Sql("SELECT iDate || iTime FROM UserLog WHERE kWorkspace = (SELECT RID FROM Workspaces WHERE cName = '" & ws & "');")
         Dim at As Date = Date.ParseExact(stamp, "yyyyMMddHHmmss", Globalization.CultureInfo.InvariantCulture)
@@ -109,6 +117,8 @@ Public Class AdminTests
         b.GetPage("userlog.aspx")
         b.Submit("cmbUsers", "1", "__EVENTTARGET", "cmbUsers")
         Assert.Matches(at.ToString("dd'/'MM'/'yyyy HH':'mm':'ss", Globalization.CultureInfo.InvariantCulture) & "</td><td>" & ws, b.Html)
+        b.Submit("cmbUsers", Rid(email), "__EVENTTARGET", "cmbUsers")
+        Assert.Contains(">log1 Smith &amp; Co</td><td>log1@example.org<", b.Html)
     End Sub
 
     <Fact>

@@ -33,13 +33,13 @@ Public Class CommentsTests
         site.Sql("INSERT INTO Comments (cMessage, kFile, iVer, kUsers, iDate, iTime) VALUES ('on version one', " & id & ", 1, 1, '20261214', '080506');")
         Dim b As Browser = LoginTests.LogIn(site, email, "pw")
         b.GetPage("ListComments.aspx?FileID=" & id & "&Ver=0")
-        For Each message As String In {"first note", "second note"}
+        For Each message As String In {"first note", "second & last note"}
             b.Submit("btnpost", "Post Comment")
             Assert.Contains("return submitForm();", b.Html)
             b.Submit("txtmsg", message, "btnsubmit", "Post")
         Next
         Dim listed As MatchCollection = Rows(b.Html)
-        Assert.Equal({"second note", "first note"}, listed.Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+        Assert.Equal({"second &amp; last note", "first note"}, listed.Cast(Of Match).Select(Function(m) m.Groups(1).Value))
         Dim stored() As String = site.Sql("SELECT iVer || iDate || iTime FROM Comments WHERE kFile = " & id & " AND iVer = 2 ORDER BY RID DESC;").Split({vbLf}, StringSplitOptions.None)
         For i As Integer = 0 To 1
             Dim s As String = stored(i)

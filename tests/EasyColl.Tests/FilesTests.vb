@@ -35,11 +35,13 @@ Public Class FilesTests
     Public Sub ListShowsFoldersAndFiles()
         Dim parent As String = Folder("lp" & id)
         Dim child As String = Folder("ls" & id, parent)
+        Folder("R&D <" & id & ">", parent)
         site.Sql("INSERT INTO Files (cName, cDesc, kFolder, kStatus, kWorkspace) VALUES ('la" & id & ".txt', 'open', " & parent & ", 8, 1), ('lb" & id & ".txt', 'locked', " & parent & ", 7, 1);" &
                  "INSERT INTO FileHistory (kFiles, iVer, kUsers, kAction, iDate, iTime) SELECT RID, 1, 1, 1, '20240105', '093000' FROM Files WHERE kFolder = " & parent & ";")
         Dim html As String = NewUser().GetPage("ListFiles.aspx?folderid=" & parent)
         Assert.Contains("\lp" & id, html)
         Assert.Contains("ListFiles.aspx?folderid=" & child & """>ls" & id, html)
+        Assert.Contains(">R&amp;D &lt;" & id & "&gt;</a>", html)
         Assert.Contains("value=F_" & Rid("Files", "la" & id & ".txt") & ">", html)
         Assert.Contains("FileDetails.aspx?fileid=" & Rid("Files", "lb" & id & ".txt") & """>lb" & id, html)
         Assert.Contains("checked_out.png", html)
@@ -66,9 +68,15 @@ Public Class FilesTests
     Public Sub UploadNewFileAndVersionWithMailRefusingOtherName()
         Dim b As Browser = NewUser()
         Dim name As String = "up" & id & ".txt"
+        site.Sql("INSERT INTO Users (cEmail, cPwd, cFirstName, cLastName, cWorkspaces, kStatus, kRoles) VALUES ('ws11" & id & "@example.org', 'pw', 'W', 'Eleven', '11;', 2, 2);")
         Assert.Contains(name, Upload(b, "UploadFile.aspx?folderid=0", name, "first", "txtDesc", "notes", "chknotify", "on"))
         Dim fileId As String = Rid("Files", name)
-        Assert.Contains("A file is just uploaded in your workspace.<br>File Name: " & name, site.Mail.WaitFor(name))
+        Dim notice As String = site.Mail.WaitFor(name)
+        Assert.Contains("A file is just uploaded in your workspace.<br>File Name: " & name, notice)
+        Assert.DoesNotContain("ws11" & id, notice)
+        Upload(b, "UploadFile.aspx?folderid=0", "drafts/ud" & id & ".txt", "draft")
+        b.GetPage("FileDetails.aspx?fileid=" & Rid("Files", "ud" & id & ".txt"))
+        Assert.Equal("draft", b.PostBack("lnkfile"))
         Dim version As String = "UploadFile.aspx?folderid=0&fileid=" & fileId & "&ver=1"
         Assert.Contains("File name must be same as original file name.", Upload(b, version, "other" & id & ".txt", "x"))
         Upload(b, version, name, "second")
@@ -104,9 +112,10 @@ Public Class FilesTests
         Dim name As String = "fd" & id & ".bin"
         Dim bytes(2999) As Byte
         Call New Random().NextBytes(bytes)
-        Upload(b, "UploadFile.aspx?folderid=0", name, bytes)
+        Upload(b, "UploadFile.aspx?folderid=0", name, bytes, "txtDesc", "Q&A - draft")
         Dim fileId As String = Rid("Files", name)
         Assert.Contains("2.93 KB", b.GetPage("FileDetails.aspx?fileid=" & fileId))
+        Assert.Contains(">Q&amp;A - draft<", b.Html)
         b.PostBack("lnkfile")
         Assert.Equal(bytes, b.Bytes)
         Assert.Equal("6", site.Sql("SELECT length(iTime) FROM FileHistory WHERE kAction = 6 AND kFiles = " & fileId & ";"))
@@ -125,8 +134,10 @@ Public Class FilesTests
         Dim fileId As String = Rid("Files", name)
         Threading.Thread.Sleep(1100) ' a version is stored under its upload time, to the second
         Upload(b, "UploadFile.aspx?folderid=0&fileid=" & fileId & "&ver=1", name, "version two")
+        site.Sql("UPDATE Users SET cLastName = 'Tester & Co' WHERE cEmail = '15files" & id & "@example.org';")
         Dim html As String = b.GetPage("FileHistory.aspx?fileid=" & fileId)
         Assert.Contains("FileDetails.aspx?fileid=" & fileId & "&ver=2"">View Version", html)
+        Assert.Contains(">15files" & id & " Tester &amp; Co<", html)
         b.GetPage("FileDetails.aspx?fileid=" & fileId & "&ver=1")
         Assert.Equal("version one", b.PostBack("lnkfile"))
     End Sub
@@ -134,16 +145,22 @@ Public Class FilesTests
     <Fact>
     Public Sub MoveFileToFolder()
         Dim b As Browser = NewUser()
-        Dim name As String = "mv" & id & ".txt"
+        Dim name As String = "mv&" & id & ".txt"
         Upload(b, "UploadFile.aspx?folderid=0", name, "moved")
         Dim fileId As String = Rid("Files", name)
         Dim target As String = Folder("mf" & id)
         b.GetPage("ListFiles.aspx")
-        Assert.Contains(name, b.ClickImage("move", "chkrow", "F_" & fileId))
+        Assert.Contains("mv&amp;" & id & ".txt", b.ClickImage("move", "chkrow", "F_" & fileId))
         Assert.Contains("Items Moved Successfully", b.Submit("targetdir", target, "btnMove", "Move"))
         Assert.Equal(target, site.Sql("SELECT kFolder FROM Files WHERE RID = " & fileId & ";"))
         b.GetPage("FileDetails.aspx?fileid=" & fileId)
         Assert.Equal("moved", b.PostBack("lnkfile"))
+        ' a folder moved into itself stays where it is, and the page says so
+        Upload(b, "UploadFile.aspx?folderid=" & target, "in" & id & ".txt", "inside")
+        b.GetPage("ListFiles.aspx")
+        b.ClickImage("move", "chkrow", "D_" & target)
+        Assert.Contains("Failed to move items", b.Submit("targetdir", target, "btnMove", "Move"))
+        Assert.Equal("0", site.Sql("SELECT kParent FROM Folders WHERE RID = " & target & ";"))
     End Sub
 
     <Fact>
@@ -181,6 +198,8 @@ Public Class FilesTests
             b.GetPage("ListFiles.aspx")
             Assert.Contains("Atleast one item must be selected", b.ClickImage(button))
         Next
+        b.GetPage("ListFiles.aspx")
+        Assert.Contains("Folders and files can not be moved together", b.ClickImage("move", "chkrow", "D_" & Folder("mx" & id) & ",F_1"))
         Dim viewer As Browser = NewUser("1")
         For Each button As String In {"newfr", "uploadfl", "delete", "CreatTask", "EmailDoc"}
             viewer.GetPage("ListFiles.aspx")

@@ -42,6 +42,7 @@ Public Class LoginTests
             Assert.Contains("Invalid Credentials!", b.Html)
             Assert.EndsWith("/login.aspx", b.Url.AbsolutePath, StringComparison.OrdinalIgnoreCase)
         Next
+        Assert.Equal("0", site.Sql("SELECT count(*) FROM UserLog WHERE kUser IN (SELECT RID FROM Users WHERE cEmail LIKE 'login_@example.org' AND cEmail <> 'login1@example.org');"))
     End Sub
 
     <Fact>
