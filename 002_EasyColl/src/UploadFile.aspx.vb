@@ -133,7 +133,7 @@ Public Class UploadFile
 			& General.GetFileLocation(m_FolderID) & "\" & iFileID & "_" & m_Date & "" & m_Time
 		End If
 		FileUpload(strUploadPath, strFile)
-		Response.Redirect("ListFiles.aspx?folderid=" & m_FolderID)
+		Response.Redirect("ListFiles.aspx?folderid=" & m_FolderID, False)
 	End Sub
 
 	Private Sub FileUpload(ByVal strPath As String, ByVal strFileName As String)
