@@ -4,7 +4,7 @@
 # stored files, logs and exports. The database is made from App_Data/schema.sql when it is missing.
 set -e
 root=$(cd "$(dirname "$0")" && pwd)
-web="$root/002_EasyColl/src"
+web="$root/EasyColl/src"
 port=${EASYCOLL_PORT:-8080}
 fport=$((port + 1))
 data=$(mkdir -p "${EASYCOLL_DATA:-$root/run}" && cd "${EASYCOLL_DATA:-$root/run}" && pwd)
