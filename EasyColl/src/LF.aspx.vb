@@ -1,5 +1,5 @@
 Option Strict Off
-Imports EasyCollLib
+Imports EasyColl
 Imports System.IO
 
 Public Class ListUsers

@@ -1,4 +1,4 @@
-Imports EasyCollLib.DataAccess
+Imports EasyColl.DataAccess
 Imports squishyWARE.WebComponents
 Imports System.IO
 Imports System.Xml
