@@ -1,4 +1,4 @@
-<%@ Page AutoEventWireup="false" Codebehind="LF.aspx.vb" Inherits="EasyColl.ListUsers" %>
+<%@ Page AutoEventWireup="false" Codebehind="ListFiles.aspx.vb" Inherits="EasyColl.ListFiles" %>
 <html>
 <head><title>Files</title><link rel="stylesheet" href="styles.css">
 <script type="text/javascript">

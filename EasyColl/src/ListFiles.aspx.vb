@@ -2,7 +2,7 @@ Option Strict Off
 Imports EasyColl
 Imports System.IO
 
-Public Class ListUsers
+Public Class ListFiles
     Inherits System.Web.UI.Page
 
     Protected WithEvents tblfiles As System.Web.UI.WebControls.Table
