@@ -151,7 +151,7 @@ Public Class CreateWorkPath
         Try
             strSelected = ToIdList(strSelected)
             Dim arrUsers As Array = strSelected.Split(",")
-            strquery = "Insert into WorkFlow (kfile,iVer,cDesc,kstatus,cUsers,kNextAssignee,bViewOnly,iDueDate,cPriority,ctype) values (" & CStr(m_intFileID) & "," & CStr(m_intVer) & ",'" & Replace(txtDesc.Text, "'", "''") & "'," & CStr(4) & ",'" & strSelected & "'," & arrUsers(0) & "," & intAssignee & "," & GetDatePickerVal() & ",'" & Replace(cmbPriority.SelectedValue, "'", "''") & "','" & strAction & "' )"
+            strquery = "Insert into WorkFlow (kfile,iVer,cDesc,kstatus,cUsers,kNextAssignee,bViewOnly,iDueDate,cPriority,ctype) values (" & CStr(m_intFileID) & "," & CStr(m_intVer) & ",'" & Replace(txtDesc.Text, "'", "''") & "'," & WorkFlowStatus.InProcess & ",'" & strSelected & "'," & arrUsers(0) & "," & intAssignee & "," & GetDatePickerVal() & ",'" & Replace(cmbPriority.SelectedValue, "'", "''") & "','" & strAction & "' )"
             objda.ExecuteQuery(strquery)
             Dim intkWorkFlow As Integer = objda.ExecuteScaler("Select max(rid) from WorkFlow where kFile = ? and cUsers = ?", m_intFileID, strSelected)
             SaveWorkPathHistory(intkWorkFlow)

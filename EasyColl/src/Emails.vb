@@ -27,7 +27,7 @@ Module Emails
         Dim strMsg As String
         Dim strbody As String
         em.MailServer = MailServer
-        em.BodyFormat = 1
+        em.BodyFormat = Web.Mail.MailFormat.Html
         em.MailTo = strTo
         em.MailFrom = AdminEmailID
         If isVer = True Then
@@ -54,7 +54,7 @@ Module Emails
         Dim em As EmailCom
         em = New EmailCom
         em.MailServer = MailServer
-        em.BodyFormat = 1
+        em.BodyFormat = Web.Mail.MailFormat.Html
         em.MailTo = strEmailTo
         em.MailFrom = strEmailFrom
         Dim strbody As String
@@ -73,7 +73,7 @@ Module Emails
         Dim em As EmailCom
         em = New EmailCom
         em.MailServer = MailServer
-        em.BodyFormat = 1
+        em.BodyFormat = Web.Mail.MailFormat.Html
         em.MailTo = stremail
         em.MailFrom = AdminEmailID
         strbody = strMsg
@@ -91,7 +91,7 @@ Module Emails
         em = New EmailCom
         Try
             em.MailServer = MailServer
-            em.BodyFormat = 1
+            em.BodyFormat = Web.Mail.MailFormat.Html
             em.MailTo = stremail
             em.MailFrom = AdminEmailID
             strbody = strMsg
@@ -128,7 +128,7 @@ Module Emails
         Dim em As EmailCom
         em = New EmailCom
         em.MailServer = MailServer
-        em.BodyFormat = 1
+        em.BodyFormat = Web.Mail.MailFormat.Html
         em.MailTo = strEmailStr
         em.MailFrom = AdminEmailID
         strbody = strMsg

@@ -179,7 +179,7 @@ Public Class ListFiles
 
     Private Sub newfr_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles newfr.Click
 
-        If CheckPermissions(CStr(Session("cPerm")), 2) = False Then
+        If CheckPermissions(CStr(Session("cPerm")), UserPerm.CreateFolder) = False Then
 
             lblmsg.Text = "Permission Denied"
 
@@ -193,7 +193,7 @@ Public Class ListFiles
 
     Public Sub DeleteFolder(ByVal intFolderID As Integer)
 
-        If CheckPermissions(CStr(Session("cPerm")), 4) = False Then
+        If CheckPermissions(CStr(Session("cPerm")), UserPerm.DeleteFolder) = False Then
 
             lblmsg.Text = "Permission Denied"
 
@@ -228,7 +228,7 @@ Public Class ListFiles
         Dim da As DataAccess
         Dim objDIR As DirectoryInfo
 
-        If CheckPermissions(CStr(Session("cPerm")), 6) = False Then
+        If CheckPermissions(CStr(Session("cPerm")), UserPerm.DeleteFile) = False Then
 
             lblmsg.Text = "Permission Denied"
 
@@ -324,7 +324,7 @@ Public Class ListFiles
     Private Sub uploadfl_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles uploadfl.Click
 
         Dim id As Array
-        If CheckPermissions(CStr(Session("cPerm")), 5) = False Then
+        If CheckPermissions(CStr(Session("cPerm")), UserPerm.UploadFile) = False Then
 
             lblmsg.Text = "Permission Denied"
 
@@ -434,7 +434,7 @@ Public Class ListFiles
 
     Private Sub CreatTask_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles CreatTask.Click
 
-        If (CheckPermissions(CStr(Session("cPerm")), 7) = False) Then
+        If (CheckPermissions(CStr(Session("cPerm")), UserPerm.CreateWorkflow) = False) Then
 
             lblmsg.Text = "Permission Denied"
 
@@ -488,7 +488,7 @@ Public Class ListFiles
 
     Private Sub EmailDoc_Click(ByVal sender As System.Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles EmailDoc.Click
 
-        If (CheckPermissions(CStr(Session("cPerm")), 3) = False) Then
+        If (CheckPermissions(CStr(Session("cPerm")), UserPerm.EmailFile) = False) Then
 
             lblmsg.Text = "Permission Denied"
 

@@ -31,7 +31,7 @@ Public Class Top2
         Dim oDa As New DataAccess
         Dim iApproved As Integer = oDa.ExecuteScaler("select top 1 kusers " & _
                         " from workflowhistory where kworkflow in (SELECT rid from WorkFlow " & _
-                        "where kstatus = " & 4 & ") order by rid asc")
+                        "where kstatus = " & WorkFlowStatus.InProcess & ") order by rid asc")
 
         lbluser.Text = "<a target=""mainframe"" href=""UserProfile.aspx?userid=" & Session("UserID") & """>" _
         & Server.HtmlEncode(EasyColl.General.GetUserName(HttpContext.Current.Session("UserID"))) & "</a>"

@@ -114,17 +114,17 @@ Public Class UserDetail
         chkmf.Checked = False
         chkuf.Checked = False
         For k = 0 To UBound(strPers)
-            If strPers(k) = 2 Then
+            If strPers(k) = UserPerm.CreateFolder Then
                 chkcf.Checked = True
-            ElseIf strPers(k) = 3 Then
+            ElseIf strPers(k) = UserPerm.EmailFile Then
                 chkmf.Checked = True
-            ElseIf strPers(k) = 4 Then
+            ElseIf strPers(k) = UserPerm.DeleteFolder Then
                 chkdf.Checked = True
-            ElseIf strPers(k) = 5 Then
+            ElseIf strPers(k) = UserPerm.UploadFile Then
                 chkuf.Checked = True
-            ElseIf strPers(k) = 6 Then
+            ElseIf strPers(k) = UserPerm.DeleteFile Then
                 chkdfl.Checked = True
-            ElseIf strPers(k) = 7 Then
+            ElseIf strPers(k) = UserPerm.CreateWorkflow Then
                 chkcw.Checked = True
             End If
         Next

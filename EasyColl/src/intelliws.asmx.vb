@@ -140,7 +140,7 @@ Public Class intelliws
             intUID = CInt(dbAccess.ExecuteScaler("Select max(rid) from Files where cName = ? and kFolder = ? and kWorkspace = ?", strName, m_Folder, m_WS))
             Me.m_date = GetNumDate()
             Me.m_time = GetNumTime()
-            sqlstr = "Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(" & intUID & "," & intVer & "," & m_User & "," & CInt(1) & "," & m_date & ",'" & m_time & "')"
+            sqlstr = "Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(" & intUID & "," & intVer & "," & m_User & "," & AppActions.UploadFile & "," & m_date & ",'" & m_time & "')"
             dbAccess.ExecuteQuery(sqlstr)
             dbAccess = Nothing
             If [m_Folder] = 0 Then
