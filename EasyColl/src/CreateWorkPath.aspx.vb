@@ -95,7 +95,7 @@ Public Class CreateWorkPath
     Private Sub FillAllUsers()
         Dim objRdr As OleDbDataReader
         Dim strquery As String
-        strquery = "select rid,cfirstname,clastname from users where ';' & cworkspaces & ';' like '%;" & CStr(m_intWorkspace) & ";%' and not cemail = 'admin'"
+        strquery = "select rid,cfirstname,clastname from users where ';' & cworkspaces & ';' like '%;" & m_intWorkspace & ";%' and not cemail = 'admin'"
         objda = New DataAccess
         Try
             objRdr = objda.GetDataReader(strquery)
@@ -145,13 +145,13 @@ Public Class CreateWorkPath
         End If
 
         If m_intVer = 0 Then
-            m_intVer = objda.ExecuteScaler("select max(iVer) from FileHistory where kfiles=" & CStr(m_intFileID))
+            m_intVer = objda.ExecuteScaler("select max(iVer) from FileHistory where kfiles=" & m_intFileID)
         End If
 
         Try
             strSelected = ToIdList(strSelected)
             Dim arrUsers As Array = strSelected.Split(",")
-            strquery = "Insert into WorkFlow (kfile,iVer,cDesc,kstatus,cUsers,kNextAssignee,bViewOnly,iDueDate,cPriority,ctype) values (" & CStr(m_intFileID) & "," & CStr(m_intVer) & ",'" & Replace(txtDesc.Text, "'", "''") & "'," & WorkFlowStatus.InProcess & ",'" & strSelected & "'," & arrUsers(0) & "," & intAssignee & "," & GetDatePickerVal() & ",'" & Replace(cmbPriority.SelectedValue, "'", "''") & "','" & strAction & "' )"
+            strquery = "Insert into WorkFlow (kfile,iVer,cDesc,kstatus,cUsers,kNextAssignee,bViewOnly,iDueDate,cPriority,ctype) values (" & m_intFileID & "," & m_intVer & ",'" & Replace(txtDesc.Text, "'", "''") & "'," & WorkFlowStatus.InProcess & ",'" & strSelected & "'," & arrUsers(0) & "," & intAssignee & "," & GetDatePickerVal() & ",'" & Replace(cmbPriority.SelectedValue, "'", "''") & "','" & strAction & "' )"
             objda.ExecuteQuery(strquery)
             Dim intkWorkFlow As Integer = objda.ExecuteScaler("Select max(rid) from WorkFlow where kFile = ? and cUsers = ?", m_intFileID, strSelected)
             SaveWorkPathHistory(intkWorkFlow)
@@ -175,7 +175,7 @@ Public Class CreateWorkPath
         objda = New DataAccess
         Dim strquery As String
         Try
-            strquery = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & CStr(intkWorkFlow) & "," & CStr(m_intWorkspace) & "," & CStr(m_intUserID) & ",10,''," & GetNumDate() & ",'" & GetNumTime() & "')"
+            strquery = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intkWorkFlow & "," & m_intWorkspace & "," & m_intUserID & ",10,''," & GetNumDate() & ",'" & GetNumTime() & "')"
             objda.ExecuteQuery(strquery)
         Catch objE As Exception
             LogError(objE)

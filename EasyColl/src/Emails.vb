@@ -25,7 +25,6 @@ Module Emails
         Dim em As EmailCom
         em = New EmailCom
         Dim strMsg As String
-        Dim strbody As String
         em.MailServer = MailServer
         em.BodyFormat = Web.Mail.MailFormat.Html
         em.MailTo = strTo
@@ -35,8 +34,7 @@ Module Emails
         Else
             strMsg = "Dear User," & "<br>" & "A file is just uploaded in your workspace.<br>File Name: " & FileName & "<br><br><br><font size=2>Please do not reply on this email as this is automatically generated email by the system</font>"
         End If
-        strbody = strMsg
-        em.MailBody = strbody
+        em.MailBody = strMsg
         em.MailSubject = "A new file is uploaded in your workspace"
         em.SendMail()
     End Sub
@@ -57,9 +55,7 @@ Module Emails
         em.BodyFormat = Web.Mail.MailFormat.Html
         em.MailTo = strEmailTo
         em.MailFrom = strEmailFrom
-        Dim strbody As String
-        strbody = strMsg
-        em.MailBody = strbody
+        em.MailBody = strMsg
         em.MailSubject = strSub
         em.Attachments = DiskPath(strFilePath)
         em.SendMail()
@@ -68,7 +64,6 @@ Module Emails
     'Send email on forget passwords
     Public Sub ForgetPasswordEmail(ByVal stremail As String, ByVal strpwd As String)
         Dim strMsg As String
-        Dim strbody As String
         strMsg = "Dear User," & "<br><br>" & "Your account access details:<br>Login ID: " & stremail & "<br>Password: " & strpwd & "<br><br><br><font size=2>Please do not reply on this email as this is automatically generated email by the system</font>"
         Dim em As EmailCom
         em = New EmailCom
@@ -76,8 +71,7 @@ Module Emails
         em.BodyFormat = Web.Mail.MailFormat.Html
         em.MailTo = stremail
         em.MailFrom = AdminEmailID
-        strbody = strMsg
-        em.MailBody = strbody
+        em.MailBody = strMsg
         em.MailSubject = "Your account access details"
         em.SendMail()
     End Sub
@@ -85,7 +79,6 @@ Module Emails
     'Send email on account activation
     Public Sub AccountActiveEmail(ByVal stremail As String, ByVal strpwd As String)
         Dim strMsg As String
-        Dim strbody As String
         strMsg = "Dear User," & "<br><br>" & "Your account is just activeted by TorteTia Administrator." & "<br><br>Please use following details for login:<br>Login ID: " & stremail & "<br>Password: " & strpwd & "<br><br><br><font size=2>Please do not reply on this email as this is automatically generated email by the system</font>"
         Dim em As EmailCom
         em = New EmailCom
@@ -94,8 +87,7 @@ Module Emails
             em.BodyFormat = Web.Mail.MailFormat.Html
             em.MailTo = stremail
             em.MailFrom = AdminEmailID
-            strbody = strMsg
-            em.MailBody = strbody
+            em.MailBody = strMsg
             em.MailSubject = "Account activation"
             em.SendMail()
         Catch ex As Exception
@@ -123,7 +115,6 @@ Module Emails
             objDataAccess = Nothing
         End Try
         Dim strMsg As String
-        Dim strbody As String
         strMsg = "Dear User," & "<br><br>" & "A new task is created in your workspace.<br>You are one of the assignees in this task." & "<br><br><br><font size=2>Please do not reply on this email as this is automatically generated email by the TorteTia.</font>"
         Dim em As EmailCom
         em = New EmailCom
@@ -131,8 +122,7 @@ Module Emails
         em.BodyFormat = Web.Mail.MailFormat.Html
         em.MailTo = strEmailStr
         em.MailFrom = AdminEmailID
-        strbody = strMsg
-        em.MailBody = strbody
+        em.MailBody = strMsg
         em.MailSubject = "A new task is created in your workspace"
         em.SendMail()
     End Sub

@@ -105,7 +105,6 @@ Public Class FileDetails
             dadb = Nothing
         End Try
 
-        Dim fileinfo As New IO.FileInfo(ViewState("Filename"))
         Response.AppendHeader("content-disposition", "attachment; filename=" & ViewState("Filename"))
         Response.WriteFile(ViewState("FilePath"))
         Response.End()

@@ -132,7 +132,7 @@ Public Class MoveItem
         Dim da As New DataAccess()
         Dim tdr As OleDb.OleDbDataReader
 
-        IDs = strIDs.Split(CType(",", Char))
+        IDs = strIDs.Split(","c)
 
         Try
             For intCount = 0 To UBound(IDs)
@@ -142,7 +142,7 @@ Public Class MoveItem
                 While tdr.Read()
 
                     'the move file record is in the filehistory
-                    CurrentDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(intFolderID, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
+                    CurrentDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & General.GetFileLocation(intFolderID) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
 
                     'If moved file exist's move it to the parent folder
                     If (CurrentDir.Exists) Then
@@ -150,7 +150,7 @@ Public Class MoveItem
                         'We have to go up so go till root from where we need the location of dir
                         Dim dirPath As String
 
-                        dirPath = General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32))
+                        dirPath = General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & General.GetFileLocation(targetdir.SelectedValue)
 
 
                         'Check for dir existance if does not exist then create it
@@ -158,13 +158,13 @@ Public Class MoveItem
 
                         If DestDir.Exists Then
 
-                            CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
+                            CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & General.GetFileLocation(targetdir.SelectedValue) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
 
                         Else
 
                             'Create Dir
                             DestDir.Create()
-                            CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
+                            CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & General.GetFileLocation(targetdir.SelectedValue) & "\" & IDs(intCount) & "_" & tdr("idate") & tdr("itime")))
 
                         End If
                     End If
@@ -191,7 +191,7 @@ Public Class MoveItem
         Dim intCount As Integer
         Dim da As New DataAccess()
 
-        IDs = strIDs.Split(CType(",", Char))
+        IDs = strIDs.Split(","c)
 
         Try
             'Move folder(s) by creating their current folder
@@ -199,21 +199,21 @@ Public Class MoveItem
             For intCount = 0 To UBound(IDs)
 
                 'Get current directory
-                CurrentDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(IDs(intCount), Int32))))
+                CurrentDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & General.GetFileLocation(IDs(intCount))))
 
                 If CurrentDir.Exists Then
 
                     'Move physical dir at the location where we move dir
-                    DestDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32))))
+                    DestDir = New IO.DirectoryInfo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & General.GetFileLocation(targetdir.SelectedValue)))
 
                     If DestDir.Exists Then
-                        CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & General.GetFolderName(IDs(intCount))))
+                        CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & General.GetFileLocation(targetdir.SelectedValue) & "\" & General.GetFolderName(IDs(intCount))))
                     Else
 
                         'Create Dir
                         DestDir.Create()
 
-                        CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(CType(Session("WSID"), Int32)) & "\" & General.GetFileLocation(CType(targetdir.SelectedValue, Int32)) & "\" & General.GetFolderName(IDs(intCount))))
+                        CurrentDir.MoveTo(DiskPath(General.FilePath & "\" & General.GetWorkspaceName(Session("WSID")) & "\" & General.GetFileLocation(targetdir.SelectedValue) & "\" & General.GetFolderName(IDs(intCount))))
 
                     End If
                 End If

@@ -27,7 +27,6 @@ Public Class Top2
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim iID As Integer = HttpContext.Current.Session("UserID")
         Dim oDa As New DataAccess
         Dim iApproved As Integer = oDa.ExecuteScaler("select top 1 kusers " & _
                         " from workflowhistory where kworkflow in (SELECT rid from WorkFlow " & _

@@ -127,10 +127,10 @@ Public Class UploadFile
 		oDa = Nothing
 		If m_FolderID = 0 Then
 			strUploadPath = EasyColl.General.FilePath & "\" & EasyColl.General.GetWorkspaceName(Session("WSID")) & "\" _
-			& iFileID & "_" & m_Date & "" & m_Time
+			& iFileID & "_" & m_Date & m_Time
 		Else
 			strUploadPath = EasyColl.General.FilePath & "\" & EasyColl.General.GetWorkspaceName(Session("WSID")) & "\" _
-			& General.GetFileLocation(m_FolderID) & "\" & iFileID & "_" & m_Date & "" & m_Time
+			& General.GetFileLocation(m_FolderID) & "\" & iFileID & "_" & m_Date & m_Time
 		End If
 		FileUpload(strUploadPath, strFile)
 		Response.Redirect("ListFiles.aspx?folderid=" & m_FolderID, False)

@@ -47,9 +47,9 @@ Public Class Authenticated
                 Dim tc4 As New TableCell
 
                 tc1.Text = "<input type=""checkbox"" name=""chkrow"" class=""chkbox"" value=" & WSDR.Item("rid") & ">"
-                tc2.Text = "<a href=""userdetail.aspx?RID=" & WSDR.Item("rid") & """>" & Server.HtmlEncode(CStr(CFN(WSDR.Item("cfirstname"), ""))) & "</a>"
-                tc3.Text = Server.HtmlEncode(CStr(CFN(WSDR.Item("clastname"), "")))
-                tc4.Text = Server.HtmlEncode(CStr(CFN(WSDR.Item("cemail"), "")))
+                tc2.Text = "<a href=""userdetail.aspx?RID=" & WSDR.Item("rid") & """>" & Server.HtmlEncode(CFN(WSDR.Item("cfirstname"), "")) & "</a>"
+                tc3.Text = Server.HtmlEncode(CFN(WSDR.Item("clastname"), ""))
+                tc4.Text = Server.HtmlEncode(CFN(WSDR.Item("cemail"), ""))
 
                 tr.Cells.Add(tc1)
                 tr.Cells.Add(tc2)

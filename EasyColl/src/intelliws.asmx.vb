@@ -53,7 +53,7 @@ Public Class intelliws
 
     <WebMethod()> Function getWorkspace() As DataSet
         Dim dbAccess As New DataAccess
-        Dim dsWorkspaces As New DataSet
+        Dim dsWorkspaces As DataSet
 
         Try
             dsWorkspaces = dbAccess.GetDataSet("Select rid,cname from workspaces")
@@ -104,7 +104,7 @@ Public Class intelliws
         Dim dbaccess As New DataAccess
         Dim intRID As Integer
 
-        intRID = dbaccess.ExecuteScaler("select rid from Files where cName = '" & Replace(CStr(strName), "'", "''") & "' and kfolder = " & [m_Folder] & " and kworkspace = " & m_WS)
+        intRID = dbaccess.ExecuteScaler("select rid from Files where cName = '" & Replace(CStr(strName), "'", "''") & "' and kfolder = " & m_Folder & " and kworkspace = " & m_WS)
         If intRID > 0 Then Return False
         Return True
     End Function
@@ -113,7 +113,7 @@ Public Class intelliws
         Dim dbaccess As New DataAccess
         Dim intStatus As Integer
 
-        intStatus = dbaccess.ExecuteScaler("select kstatus from Files where cName = '" & Replace(CStr(strName), "'", "''") & "' and kfolder = " & [m_Folder] & " and kworkspace = " & m_WS)
+        intStatus = dbaccess.ExecuteScaler("select kstatus from Files where cName = '" & Replace(CStr(strName), "'", "''") & "' and kfolder = " & m_Folder & " and kworkspace = " & m_WS)
         If intStatus = 7 Then Return False
         Return True
     End Function
@@ -125,7 +125,7 @@ Public Class intelliws
             If Not IsPlainFileName(strName) Then Return "error"
             If Not CheckName(strName) Then Return "exists"
 
-            Dim strSQL As String = "Insert into Files(cName,cDesc,kFolder,kStatus,kWorkspace) values('" & Replace(strName, "'", "''") & "','" & Replace(m_desc, "'", "''") & "'," & CStr([m_Folder]) & "," & IIf([m_Allow], 8, 7) & "," & m_WS & ")"
+            Dim strSQL As String = "Insert into Files(cName,cDesc,kFolder,kStatus,kWorkspace) values('" & Replace(strName, "'", "''") & "','" & Replace(m_desc, "'", "''") & "'," & m_Folder & "," & IIf(m_Allow, 8, 7) & "," & m_WS & ")"
             Dim dbAccess As DataAccess
             Try
                 dbAccess = New DataAccess
@@ -143,10 +143,10 @@ Public Class intelliws
             sqlstr = "Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(" & intUID & "," & intVer & "," & m_User & "," & AppActions.UploadFile & "," & m_date & ",'" & m_time & "')"
             dbAccess.ExecuteQuery(sqlstr)
             dbAccess = Nothing
-            If [m_Folder] = 0 Then
-                strFullPath = FilePath & "\" & strWS & "\" & CStr(intUID) & "_" & m_date & m_time
+            If m_Folder = 0 Then
+                strFullPath = FilePath & "\" & strWS & "\" & intUID & "_" & m_date & m_time
             Else
-                strFullPath = FilePath & "\" & strWS & "\" & GetFileLocation(CInt([m_Folder])) & "\" & CStr(intUID) & "_" & m_date & m_time
+                strFullPath = FilePath & "\" & strWS & "\" & GetFileLocation(m_Folder) & "\" & intUID & "_" & m_date & m_time
             End If
             FileUpload(strFullPath, strName)
             Return "done"
@@ -198,7 +198,7 @@ Public Class intelliws
         If strEmail = "" Or intStatus = 1 Then
             Return False
         Else
-            Dim arrSplit As Array = strWorkSpace.Split(CType(";", Char))
+            Dim arrSplit As Array = strWorkSpace.Split(";"c)
             Dim i As Integer
             For i = 0 To UBound(arrSplit)
                 If arrSplit(i) = m_WS Then

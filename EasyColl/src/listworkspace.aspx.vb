@@ -51,8 +51,8 @@ Public Class ListWorkSpace
                 Dim tc4 As New TableCell
 
                 tc1.Text = "<input type=""checkbox"" name=""chkrow"" class=""chkbox"" value=" & WSDR.Item("rid") & ">"
-                tc2.Text = Server.HtmlEncode(CStr(CFN(WSDR.Item("cname"), "")))
-                tc3.Text = Server.HtmlEncode(CStr(CFN(WSDR.Item("cdesc"), "")))
+                tc2.Text = Server.HtmlEncode(CFN(WSDR.Item("cname"), ""))
+                tc3.Text = Server.HtmlEncode(CFN(WSDR.Item("cdesc"), ""))
                 tc4.Text = "<a href=""ListWorkspace.aspx?delrid=" & WSDR.Item("rid") & "&key=" & Session("delkey") & """>Delete</a>"
 
 

@@ -45,9 +45,9 @@ Public Class userlist
                 r = r + 1
                 Dim tcchk, tcLnk, tcLname, tcEmail As New TableCell
                 tcchk.Text = "<input type=""checkbox"" name=""chkrow"" class=""chkbox"" value=" & dtr.Item("rid") & ">"
-                tcLnk.Text = "<a href=""userdetail.aspx?RID=" & dtr.Item("rid") & """>" & Server.HtmlEncode(CStr(CFN(dtr.Item("cfirstname"), ""))) & "</a>"
-                tcLname.Text = Server.HtmlEncode(CStr(CFN(dtr.Item("clastname"), "")))
-                tcEmail.Text = Server.HtmlEncode(CStr(CFN(dtr.Item("cemail"), "")))
+                tcLnk.Text = "<a href=""userdetail.aspx?RID=" & dtr.Item("rid") & """>" & Server.HtmlEncode(CFN(dtr.Item("cfirstname"), "")) & "</a>"
+                tcLname.Text = Server.HtmlEncode(CFN(dtr.Item("clastname"), ""))
+                tcEmail.Text = Server.HtmlEncode(CFN(dtr.Item("cemail"), ""))
 
                 tr.Cells.Add(tcchk)
                 tr.Cells.Add(tcLnk)

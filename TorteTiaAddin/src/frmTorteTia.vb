@@ -32,7 +32,6 @@ Public Class frmTorteTia
 #End Region
 
     Private Sub frmTorteTia_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim objcon As Connect
         Dim objset As frmsett
         Dim objws As localhost.intelliws
         Try
@@ -49,7 +48,7 @@ Public Class frmTorteTia
 
             lbldoc.Text = m_filepath
 
-            Dim dtWS As New DataTable
+            Dim dtWS As DataTable
             dtWS = objws.getWorkspace.Tables(0)
             cmbWorkspace.DataSource = dtWS
             cmbWorkspace.DisplayMember = "cname"
@@ -69,7 +68,6 @@ Public Class frmTorteTia
             MsgBox(ex.Message, MsgBoxStyle.Information, "TorteTia - Error")
         Finally
             objset = Nothing
-            objcon = Nothing
             objws = Nothing
 
         End Try
@@ -101,7 +99,7 @@ Public Class frmTorteTia
 
     End Sub
     Private Sub FillFolder()
-        Dim dt As New DataTable
+        Dim dt As DataTable
 
         Dim objws As New localhost.intelliws
         objws.Url = m_strurl + "/intelliws.asmx"
