@@ -70,13 +70,13 @@ Public Class CreateFolder
             intPrevParent = objda.ExecuteScaler(strquery)
             intCount = 1
 
-            If intPrevParent = 0 Or intPrevParent = 0 Then
+            If intPrevParent = 0 Then
 
             Else
                 strquery = "SELECT kparent from folders where kparent <> 0 and Rid = " & intPrevParent
                 intParent = objda.ExecuteScaler(strquery)
                 intCount = intCount + 1
-                If (intParent = 0 Or intParent = 0) Then
+                If intParent = 0 Then
 
                 Else
                     strquery = "SELECT kparent from folders where kparent <> 0 and Rid = " & intParent

@@ -477,7 +477,7 @@ Public Class ListFiles
 
         End Try
 
-        If intCount = 0 Or intCount = 0 Then
+        If intCount = 0 Then
 
         Else
             Return "<a href=""ListComments.aspx?FileID=" & intFileID & "&Ver=0""><img title=""Click here to view comments on this file"" src=""images\info-icon.jpg"" border=0></a>"
