@@ -50,14 +50,14 @@ Public Class BatchUpload
                 ElseIf vals() = False AndAlso CInt(objda.ExecuteScaler("select count(rid) from Files")) >= 50 Then
                     lblmsg.Text = "<br>Free version of TorteTia supports only 50 file uploads."
                     Exit While
-                ElseIf CInt(RunSql("select count(rid) from Files where cName = ? and kFolder = ? and kWorkspace = ?", strFile, targetdir.SelectedValue, Session("WSID"))) > 0 Then
+                ElseIf CInt(objda.ExecuteScaler("select count(rid) from Files where cName = ? and kFolder = ? and kWorkspace = ?", strFile, targetdir.SelectedValue, Session("WSID"))) > 0 Then
                     lblmsg.Text = "A file already exist with the same name"
                 Else
-                    RunSql("Insert into Files(cName,cDesc,kFolder,kStatus,kWorkspace) values(?,'',?,8,?)", strFile, targetdir.SelectedValue, Session("WSID"))
-                    intFileID = RunSql("Select max(rid) from Files where cName = ? and kFolder = ? and kWorkspace = ?", strFile, targetdir.SelectedValue, Session("WSID"))
+                    objda.ExecuteScaler("Insert into Files(cName,cDesc,kFolder,kStatus,kWorkspace) values(?,'',?,8,?)", strFile, targetdir.SelectedValue, Session("WSID"))
+                    intFileID = objda.ExecuteScaler("Select max(rid) from Files where cName = ? and kFolder = ? and kWorkspace = ?", strFile, targetdir.SelectedValue, Session("WSID"))
                     strDate = GetNumDate()
                     strTime = GetNumTime()
-                    RunSql("Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(?,1,?,?,?,?)", intFileID, Session("UserID"), AppActions.UploadFile, strDate, strTime)
+                    objda.ExecuteScaler("Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(?,1,?,?,?,?)", intFileID, Session("UserID"), AppActions.UploadFile, strDate, strTime)
                     strPath = DiskPath(FilePath & "\" & GetWorkspaceName(Session("WSID")) & "\" & GetFileLocation(targetdir.SelectedValue) & "\" & intFileID & "_" & strDate & strTime)
                     IO.Directory.CreateDirectory(strPath)
                     objfile = IO.File.Create(IO.Path.Combine(strPath, strFile))
@@ -74,21 +74,6 @@ Public Class BatchUpload
             objda = Nothing
         End Try
     End Sub
-
-    Private Function RunSql(ByVal strSQL As String, ByVal ParamArray objValues() As Object) As Object
-        Dim objconn As New OleDbConnection(ConfigurationSettings.AppSettings.Get("ConnString"))
-        Dim objcmd As New OleDbCommand(strSQL, objconn)
-        Dim objValue As Object
-        For Each objValue In objValues
-            objcmd.Parameters.AddWithValue("?", objValue)
-        Next
-        Try
-            objconn.Open()
-            Return objcmd.ExecuteScalar()
-        Finally
-            objconn.Close()
-        End Try
-    End Function
 
     Private Sub fillAllFolders()
         Dim objda As New DataAccess
