@@ -52,38 +52,38 @@ Public Class CreateWorkPath
     End Sub
 
     Private Sub fillDatePicker()
-        Dim lpLmnt As Integer
-        For lpLmnt = 1 To 31
-            If Len(lpLmnt.ToString) < 2 Then
-                cmbDay.Items.Add(New ListItem("0" & lpLmnt, "0" & lpLmnt))
+        Dim i As Integer
+        For i = 1 To 31
+            If Len(i.ToString) < 2 Then
+                cmbDay.Items.Add(New ListItem("0" & i, "0" & i))
             Else
-                cmbDay.Items.Add(New ListItem(lpLmnt, lpLmnt))
+                cmbDay.Items.Add(New ListItem(i, i))
             End If
         Next
-        For lpLmnt = 1 To 12
-            If Len(lpLmnt.ToString) < 2 Then
-                cmbMonth.Items.Add(New ListItem("0" & lpLmnt, "0" & lpLmnt))
+        For i = 1 To 12
+            If Len(i.ToString) < 2 Then
+                cmbMonth.Items.Add(New ListItem("0" & i, "0" & i))
             Else
-                cmbMonth.Items.Add(New ListItem(lpLmnt, lpLmnt))
+                cmbMonth.Items.Add(New ListItem(i, i))
             End If
         Next
-        For lpLmnt = 2005 To Now.Year + 15
-            cmbYear.Items.Add(New ListItem(lpLmnt, lpLmnt))
+        For i = 2005 To Now.Year + 15
+            cmbYear.Items.Add(New ListItem(i, i))
         Next
-        Dim lpLmnt1 As Integer
-        For lpLmnt1 = 0 To cmbDay.Items.Count - 1
-            If Now.Day = CDbl(cmbDay.Items(lpLmnt1).Value) Then
-                cmbDay.Items(lpLmnt1).Selected = True
+        Dim j As Integer
+        For j = 0 To cmbDay.Items.Count - 1
+            If Now.Day = CDbl(cmbDay.Items(j).Value) Then
+                cmbDay.Items(j).Selected = True
             End If
         Next
-        For lpLmnt1 = 0 To cmbMonth.Items.Count - 1
-            If Now.Month = CDbl(cmbMonth.Items(lpLmnt1).Value) Then
-                cmbMonth.Items(lpLmnt1).Selected = True
+        For j = 0 To cmbMonth.Items.Count - 1
+            If Now.Month = CDbl(cmbMonth.Items(j).Value) Then
+                cmbMonth.Items(j).Selected = True
             End If
         Next
-        For lpLmnt1 = 0 To cmbYear.Items.Count - 1
-            If Now.Year = CDbl(cmbYear.Items(lpLmnt1).Value) Then
-                cmbYear.Items(lpLmnt1).Selected = True
+        For j = 0 To cmbYear.Items.Count - 1
+            If Now.Year = CDbl(cmbYear.Items(j).Value) Then
+                cmbYear.Items(j).Selected = True
             End If
         Next
     End Sub
@@ -136,7 +136,7 @@ Public Class CreateWorkPath
     Private Sub SaveWorkPath(ByVal strSelected As String)
         objda = New DataAccess
         Dim strquery As String
-        Dim intAssignee As Integer = 0
+        Dim intViewOnly As Integer = 0
         Dim strAction As String
         If chkflow.Checked Then
             strAction = "wf"
@@ -151,7 +151,7 @@ Public Class CreateWorkPath
         Try
             strSelected = ToIdList(strSelected)
             Dim arrUsers As Array = strSelected.Split(",")
-            strquery = "Insert into WorkFlow (kfile,iVer,cDesc,kstatus,cUsers,kNextAssignee,bViewOnly,iDueDate,cPriority,ctype) values (" & m_intFileID & "," & m_intVer & ",'" & Replace(txtDesc.Text, "'", "''") & "'," & WorkFlowStatus.InProcess & ",'" & strSelected & "'," & arrUsers(0) & "," & intAssignee & "," & GetDatePickerVal() & ",'" & Replace(cmbPriority.SelectedValue, "'", "''") & "','" & strAction & "' )"
+            strquery = "Insert into WorkFlow (kfile,iVer,cDesc,kstatus,cUsers,kNextAssignee,bViewOnly,iDueDate,cPriority,ctype) values (" & m_intFileID & "," & m_intVer & ",'" & Replace(txtDesc.Text, "'", "''") & "'," & WorkFlowStatus.InProcess & ",'" & strSelected & "'," & arrUsers(0) & "," & intViewOnly & "," & GetDatePickerVal() & ",'" & Replace(cmbPriority.SelectedValue, "'", "''") & "','" & strAction & "' )"
             objda.ExecuteQuery(strquery)
             Dim intkWorkFlow As Integer = objda.ExecuteScaler("Select max(rid) from WorkFlow where kFile = ? and cUsers = ?", m_intFileID, strSelected)
             SaveWorkPathHistory(intkWorkFlow)
@@ -164,9 +164,9 @@ Public Class CreateWorkPath
 
     Private Function ToIdList(ByVal strIds As String) As String
         Dim arrIds() As String = strIds.Split(","c)
-        Dim lpLmnt As Integer
-        For lpLmnt = 0 To arrIds.Length - 1
-            arrIds(lpLmnt) = CStr(CInt(arrIds(lpLmnt)))
+        Dim i As Integer
+        For i = 0 To arrIds.Length - 1
+            arrIds(i) = CStr(CInt(arrIds(i)))
         Next
         Return String.Join(",", arrIds)
     End Function
@@ -189,10 +189,10 @@ Public Class CreateWorkPath
     End Sub
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
-        Dim lpLmnt As Integer
+        Dim i As Integer
         Dim strUsers As String
-        For lpLmnt = 0 To lstSelUsers.Items.Count - 1
-            strUsers = strUsers & lstSelUsers.Items(lpLmnt).Value & ","
+        For i = 0 To lstSelUsers.Items.Count - 1
+            strUsers = strUsers & lstSelUsers.Items(i).Value & ","
         Next
         If strUsers = "" Then
             lblmsg.Text = "Atleast one item must be selected"

@@ -34,7 +34,7 @@ Public Class TaskTracking
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         m_intUserID = CType(Session.Item("UserID"), Integer)
-        ViewState.Add("intWFID", Session("WSID"))
+        ViewState.Add("intWSID", Session("WSID"))
         ViewState.Add("intUserID", Session("UserID"))
         LoadTasks()
     End Sub
@@ -92,7 +92,7 @@ Public Class TaskTracking
         For Each strRid As String In Split(Request.Form("chkrow"), ",")
             Dim intrid As Integer = Val(strRid)
             objDa.ExecuteQuery("Update WorkFlow set kstatus = 10 where rid = " & intrid)
-            Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intrid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",14,'Archived'," & GetNumDate() & ",'" & GetNumTime() & "')"
+            Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intrid & "," & ViewState("intWSID") & "," & ViewState("intUserID") & ",14,'Archived'," & GetNumDate() & ",'" & GetNumTime() & "')"
             objDa.ExecuteQuery(strSQL)
         Next
         objDa = Nothing
@@ -104,7 +104,7 @@ Public Class TaskTracking
         For Each strRid As String In Split(Request.Form("chkrow"), ",")
             Dim intRid As Integer = Val(strRid)
             objDa.ExecuteQuery("Update WorkFlow set kstatus = 6 where rid = " & intRid)
-            Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intRid & "," & ViewState("intWFID") & "," & ViewState("intUserID") & ",13,'Cancelled'," & GetNumDate() & ",'" & GetNumTime() & "')"
+            Dim strSQL As String = "Insert into WorkFlowHistory (kWorkflow,KWorkspace,kUsers,kAction,cComments,iDate,iTime) values (" & intRid & "," & ViewState("intWSID") & "," & ViewState("intUserID") & ",13,'Cancelled'," & GetNumDate() & ",'" & GetNumTime() & "')"
             objDa.ExecuteQuery(strSQL)
         Next
         objDa = Nothing

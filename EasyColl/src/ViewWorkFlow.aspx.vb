@@ -55,24 +55,24 @@ Public Class ViewWorkFlow
                     tr.CssClass = "gridbg"
                 End If
                 counter += 1
-                Dim curax As New TableCell
-                Dim cura As New TableCell
-                Dim curai As New TableCell
-                Dim curB As New TableCell
-                Dim curC As New TableCell
+                Dim tcPriority As New TableCell
+                Dim tcOwner As New TableCell
+                Dim tcDesc As New TableCell
+                Dim tcDueDate As New TableCell
+                Dim tcHistory As New TableCell
 
-                curax.Text = dr("cPriority")
-                cura.Text = Server.HtmlEncode(General.getTaskOwner(dr("rid")))
-                curai.Text = "<a href=""ViewWorkFlowDetails.aspx?RID=" & dr("rid") & """>" & Server.HtmlEncode(General.LimitChars(dr("cDesc"), 40)) & "</a>"
-                curB.Text = General.GetDateTime(dr("iDueDate"), "")
-                curC.Text = "<a href=""WFHistory.aspx?rid=" & dr("rid") & """>" & "Show" & "</a>"
+                tcPriority.Text = dr("cPriority")
+                tcOwner.Text = Server.HtmlEncode(General.getTaskOwner(dr("rid")))
+                tcDesc.Text = "<a href=""ViewWorkFlowDetails.aspx?RID=" & dr("rid") & """>" & Server.HtmlEncode(General.LimitChars(dr("cDesc"), 40)) & "</a>"
+                tcDueDate.Text = General.GetDateTime(dr("iDueDate"), "")
+                tcHistory.Text = "<a href=""WFHistory.aspx?rid=" & dr("rid") & """>" & "Show" & "</a>"
 
 
-                tr.Cells.Add(curax)
-                tr.Cells.Add(cura)
-                tr.Cells.Add(curai)
-                tr.Cells.Add(curB)
-                tr.Cells.Add(curC)
+                tr.Cells.Add(tcPriority)
+                tr.Cells.Add(tcOwner)
+                tr.Cells.Add(tcDesc)
+                tr.Cells.Add(tcDueDate)
+                tr.Cells.Add(tcHistory)
                 tblwf.Rows.Add(tr)
 
             End While

@@ -22,8 +22,8 @@ Public Class WFHistory
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        Dim intFileId As Integer = CInt(Request.QueryString("rid"))
-        ListHistory(intFileId)
+        Dim intWFID As Integer = CInt(Request.QueryString("rid"))
+        ListHistory(intWFID)
     End Sub
     Private Sub ListHistory(ByVal intWFID As Integer)
 
@@ -53,22 +53,22 @@ Public Class WFHistory
                 counter += 1
 
                 'creating the cells in the row
-                Dim cura As New TableCell
-                Dim curB As New TableCell
-                Dim curC As New TableCell
-                Dim curD As New TableCell
+                Dim tcUser As New TableCell
+                Dim tcDate As New TableCell
+                Dim tcAction As New TableCell
+                Dim tcComments As New TableCell
 
-                cura.Text = Server.HtmlEncode(CFN(dr("cusername")))
-                curB.Text = General.GetDateTime(dr("idate"), dr("itime"))
-                curC.Text = dr("cname")
+                tcUser.Text = Server.HtmlEncode(CFN(dr("cusername")))
+                tcDate.Text = General.GetDateTime(dr("idate"), dr("itime"))
+                tcAction.Text = dr("cname")
 
-                curD.Text = Server.HtmlEncode(CFN(dr("cComments")))
+                tcComments.Text = Server.HtmlEncode(CFN(dr("cComments")))
 
                 'now adding 4 cells in the row
-                tr.Cells.Add(cura)
-                tr.Cells.Add(curB)
-                tr.Cells.Add(curC)
-                tr.Cells.Add(curD)
+                tr.Cells.Add(tcUser)
+                tr.Cells.Add(tcDate)
+                tr.Cells.Add(tcAction)
+                tr.Cells.Add(tcComments)
 
                 tblFileHistory.Rows.Add(tr)
             End While
