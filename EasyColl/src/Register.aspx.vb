@@ -74,17 +74,17 @@ Public Class Register
     Private Sub btnsubmit_ServerClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnsubmit.ServerClick
         Dim intCount As Integer
         Dim strValues As String
-        Dim strSQL As String
-        Dim Derepwd As String
+        Dim strEmail As String
+        Dim strWorkspaces As String
         For intCount = 0 To selworkspace.Items.Count - 1
             If selworkspace.Items(intCount).Selected = True Then
-                Derepwd = Derepwd & selworkspace.Items(intCount).Value & ";"
+                strWorkspaces = strWorkspaces & selworkspace.Items(intCount).Value & ";"
             End If
         Next
-        strValues = "'" & Replace(txtemail.Value, "'", "''") & "','" & Replace(txtpwd.Value, "'", "''") & "','" & Replace(txtfname.Value, "'", "''") & "','" & Replace(txtlname.Value, "'", "''") & "','" & Replace(Derepwd, "'", "''") & "'"
+        strValues = "'" & Replace(txtemail.Value, "'", "''") & "','" & Replace(txtpwd.Value, "'", "''") & "','" & Replace(txtfname.Value, "'", "''") & "','" & Replace(txtlname.Value, "'", "''") & "','" & Replace(strWorkspaces, "'", "''") & "'"
         objda = New DataAccess
-        strSQL = objda.ExecuteScaler("select cemail from Users where cemail ='" & Replace(txtemail.Value, "'", "''") & "'")
-        If strSQL Is Nothing Then
+        strEmail = objda.ExecuteScaler("select cemail from Users where cemail ='" & Replace(txtemail.Value, "'", "''") & "'")
+        If strEmail Is Nothing Then
             SaveDetails(strValues)
         Else
             lblmsg.Text = "A User with same Email ID already exists."

@@ -70,19 +70,19 @@ Public Class Login
     Private Function AuthenticateUser(ByVal strUsername As String, ByVal strPassword As String) As Boolean
         Dim objdata As New DataAccess
         Dim d As OleDb.OleDbDataReader
-        Dim pass, roles, perm As String
+        Dim pass, workspaces, perm As String
         Dim Status As Integer
         Dim sql As String
         sql = "select top 1 rid,cemail,kroles,cpwd,cworkspaces,kstatus,cpermissions from Users where cemail = '" & Replace(strUsername, "'", "''") & "' and cpwd = '" & Replace(strPassword, "'", "''") & "'"
         d = objdata.GetDataReader(sql)
-        Dim gotData As String
+        Dim email As String
 
         Try
             While d.Read
-                gotData = d("cemail")
+                email = d("cemail")
                 pass = d("cpwd")
                 perm = CFN(d("cpermissions"), 0)
-                roles = d("cworkspaces")
+                workspaces = d("cworkspaces")
                 Status = d("kstatus")
                 m_intUser = d("rid")
                 m_intRole = d("kRoles")
@@ -91,18 +91,18 @@ Public Class Login
             d.Close()
         End Try
 
-        If gotData = "" Or Status = 1 Or Status = 9 Then
+        If email = "" Or Status = 1 Or Status = 9 Then
             Return False
         End If
-        If gotData = "admin" Then
-            AuthorizeUser(gotData, perm, True)
+        If email = "admin" Then
+            AuthorizeUser(email, perm, True)
             Exit Function
         End If
-        Dim RolesArray As Array = roles.Split(";")
+        Dim WorkspacesArray As Array = workspaces.Split(";")
         Dim y As Integer
-        For y = 0 To UBound(RolesArray)
-            If RolesArray(y) = cmbWS.SelectedValue Then
-                AuthorizeUser(gotData, perm, True)
+        For y = 0 To UBound(WorkspacesArray)
+            If WorkspacesArray(y) = cmbWS.SelectedValue Then
+                AuthorizeUser(email, perm, True)
                 Exit For
             End If
         Next
