@@ -38,12 +38,12 @@ Public Class DataExport
     End Sub
 
     Private Sub btnDownload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btndownload.Click
-        Dim Path As String = ConfigurationSettings.AppSettings.Get("FilesPath")
-        Dim i As Integer = cmbfolders.SelectedValue
-        Path = Path & "\" & GetWorkspaceName(Session("WSID")) & "\" & GetFileLocation(i)
+        Dim strPath As String = ConfigurationSettings.AppSettings.Get("FilesPath")
+        Dim intFolderID As Integer = cmbfolders.SelectedValue
+        strPath = strPath & "\" & GetWorkspaceName(Session("WSID")) & "\" & GetFileLocation(intFolderID)
 
         Try
-            CreateZip(DiskPath(Path), DiskPath(ConfigurationSettings.AppSettings.Get("DataExportPath") & "\TorteTia_Data.zip"))
+            CreateZip(DiskPath(strPath), DiskPath(ConfigurationSettings.AppSettings.Get("DataExportPath") & "\TorteTia_Data.zip"))
         Catch ex As Exception
             LogError(ex)
         Finally

@@ -11,7 +11,7 @@
   <tr><td>Location</td><td><asp:Label id="lblloc" runat="server"></asp:Label></td></tr>
   <tr><td>Version</td><td><asp:Label id="lblver" runat="server"></asp:Label></td></tr>
   <tr><td>Uploaded</td><td><asp:Label id="lbldate" runat="server"></asp:Label></td></tr>
-  <tr><td>Size</td><td><asp:Label id="lbluser" runat="server"></asp:Label></td></tr>
+  <tr><td>Size</td><td><asp:Label id="lblsize" runat="server"></asp:Label></td></tr>
   <tr><td></td><td><asp:Button id="btnlock" runat="server" Text="Lock"></asp:Button></td></tr>
   <tr><td colspan="2"><asp:Label id="lblnewver" runat="server"></asp:Label> | <asp:Label id="lblhist" runat="server"></asp:Label>
     <asp:LinkButton id="lnkhist" runat="server" Visible="false"></asp:LinkButton></td></tr>

@@ -13,7 +13,7 @@ Public Class FileDetails
     Protected WithEvents lblloc As System.Web.UI.WebControls.Label
     Protected WithEvents lblver As System.Web.UI.WebControls.Label
     Protected WithEvents lbldate As System.Web.UI.WebControls.Label
-    Protected WithEvents lbluser As System.Web.UI.WebControls.Label
+    Protected WithEvents lblsize As System.Web.UI.WebControls.Label
     Protected WithEvents lnkhist As System.Web.UI.WebControls.LinkButton
     Protected WithEvents lblhist As System.Web.UI.WebControls.Label
     Protected WithEvents lblnewver As System.Web.UI.WebControls.Label
@@ -81,10 +81,10 @@ Public Class FileDetails
             End While
             'to obtain file size
             Dim finfo As IO.FileInfo
-            Dim intSize As String
+            Dim lngSize As Long
             finfo = New IO.FileInfo(ViewState("FilePath"))
-            intSize = finfo.Length
-            lbluser.Text = Math.Round(intSize / 1024, 2) & " KB"
+            lngSize = finfo.Length
+            lblsize.Text = Math.Round(lngSize / 1024, 2) & " KB"
         Catch ex As Exception
             LogError(ex)
         Finally

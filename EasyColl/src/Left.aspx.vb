@@ -76,18 +76,18 @@ Public Class Left
     End Sub
 
     Private Sub tvmec_TreeNodeChecked(ByVal sender As Object, ByVal e As System.EventArgs) Handles tvmec.TreeNodeChecked
-        Dim nej As squishyTREE.TreeViewNodeClickEventArgs
-        nej = e
+        Dim nodeArgs As squishyTREE.TreeViewNodeClickEventArgs
+        nodeArgs = e
         jsPc.Controls.Add(New LiteralControl("<script>" & _
-                                       "jumpToSource('" & nej.Node.Key & "');" & _
+                                       "jumpToSource('" & nodeArgs.Node.Key & "');" & _
                                        "</script>"))
     End Sub
 
     Private Sub tvmec_SelectedNodeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tvmec.SelectedNodeChanged
-        Dim nej As squishyTREE.TreeViewNodeClickEventArgs
-        nej = e
+        Dim nodeArgs As squishyTREE.TreeViewNodeClickEventArgs
+        nodeArgs = e
         jsPc.Controls.Add(New LiteralControl("<script>" & _
-                                       "jumpToSource('" & nej.Node.Key & "');" & _
+                                       "jumpToSource('" & nodeArgs.Node.Key & "');" & _
                                        "</script>"))
     End Sub
 End Class

@@ -96,7 +96,6 @@ Public Class ListFiles
 
             Dim row As TableRow
             Dim remainder As Integer
-            Dim quotient As Integer
             Dim x As Integer = 1
 
             Dim chkbox As TableCell
@@ -112,7 +111,7 @@ Public Class ListFiles
                 row.HorizontalAlign = HorizontalAlign.Center
                 row.VerticalAlign = VerticalAlign.Middle
 
-                quotient = Math.DivRem(x, 2, remainder)
+                Math.DivRem(x, 2, remainder)
 
                 If (remainder = 0) Then
                     row.CssClass = "gridbg"

@@ -83,7 +83,7 @@ Public Class UploadFile
 		Dim strFile As String = uploadfile.PostedFile.FileName.Substring(uploadfile.PostedFile.FileName.LastIndexOfAny("\/") + 1)
         Dim iFileID As Integer ' Fileid
 		Dim strUploadPath As String ' Physical Path 
-		Dim strFin As String
+		Dim strHistorySql As String
 		Dim oDa As DataAccess
 		If m_FileID = 0 Then ' Insert File
 			'   If File Already Exists then return 
@@ -91,13 +91,13 @@ Public Class UploadFile
                 lblmsg.Text = "A file already exist with the same name"
                 Exit Sub
             End If
-			Dim strVer As String = "Insert into Files(cName,cDesc,kFolder,kStatus,kWorkspace) values('" _
+			Dim strFileSql As String = "Insert into Files(cName,cDesc,kFolder,kStatus,kWorkspace) values('" _
 				& Replace(strFile, "'", "''") & "','" & Replace(txtDesc.Text, "'", "''") & "'," & m_FolderID & "," & IIf(chkAllowVer.Checked = True, 8, 7) _
 				& "," & Session("WSID") & ")"
 
 			Try
 				oDa = New DataAccess()
-                oDa.ExecuteQuery(strVer)
+                oDa.ExecuteQuery(strFileSql)
 			Catch ex As OleDb.OleDbException
                 EasyColl.General.LogError(ex)
                 Exit Sub
@@ -119,11 +119,11 @@ Public Class UploadFile
 
         m_Date = EasyColl.General.GetNumDate()
         m_Time = EasyColl.General.GetNumTime()
-        strFin = "Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(" _
+        strHistorySql = "Insert into FileHistory(kFiles,iVer,kUsers,kAction,iDate,iTime) values(" _
 			& iFileID & "," & iVer & "," & Session("UserID") & "," & EasyColl.General.AppActions.UploadFile & "," & m_Date _
 			& ",'" & m_Time & "')"
 
-		oDa.ExecuteQuery(strFin)
+		oDa.ExecuteQuery(strHistorySql)
 		oDa = Nothing
 		If m_FolderID = 0 Then
 			strUploadPath = EasyColl.General.FilePath & "\" & EasyColl.General.GetWorkspaceName(Session("WSID")) & "\" _
