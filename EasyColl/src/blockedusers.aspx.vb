@@ -23,15 +23,15 @@ Public Class BlockedUsers
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim WSDR As OleDb.OleDbDataReader
+        Dim dtr As OleDb.OleDbDataReader
         Dim odw As New DataAccess
         Dim sql As String = "Select rid,cemail,cfirstname,clastname from Users where kstatus = (select rid from status where cName='Blocked' and cType='User') and kRoles <> 1"
-        WSDR = odw.GetDataReader(sql)
+        dtr = odw.GetDataReader(sql)
         Dim trn As Integer = 1
         Dim evn As Integer
 
         Try
-            While WSDR.Read
+            While dtr.Read
                 Dim tr As New TableRow
                 tr.HorizontalAlign = HorizontalAlign.Center
                 tr.VerticalAlign = VerticalAlign.Middle
@@ -46,10 +46,10 @@ Public Class BlockedUsers
                 Dim tc3 As New TableCell
                 Dim tc4 As New TableCell
 
-                tc1.Text = "<input type=""checkbox"" name=""chkrow"" class=""chkbox"" value=" & WSDR.Item("rid") & ">"
-                tc2.Text = "<a href=""userdetail.aspx?RID=" & WSDR.Item("rid") & """>" & Server.HtmlEncode(CFN(WSDR.Item("cfirstname"), "")) & "</a>"
-                tc3.Text = Server.HtmlEncode(CFN(WSDR.Item("clastname"), ""))
-                tc4.Text = Server.HtmlEncode(CFN(WSDR.Item("cemail"), ""))
+                tc1.Text = "<input type=""checkbox"" name=""chkrow"" class=""chkbox"" value=" & dtr.Item("rid") & ">"
+                tc2.Text = "<a href=""userdetail.aspx?RID=" & dtr.Item("rid") & """>" & Server.HtmlEncode(CFN(dtr.Item("cfirstname"), "")) & "</a>"
+                tc3.Text = Server.HtmlEncode(CFN(dtr.Item("clastname"), ""))
+                tc4.Text = Server.HtmlEncode(CFN(dtr.Item("cemail"), ""))
 
                 tr.Cells.Add(tc1)
                 tr.Cells.Add(tc2)
@@ -62,7 +62,7 @@ Public Class BlockedUsers
         Catch ex As Exception
             LogError(ex)
         Finally
-            WSDR.Close()
+            dtr.Close()
             odw = Nothing
         End Try
     End Sub
