@@ -1,5 +1,4 @@
 Imports System.IO
-Imports wsWorkSpace
 
 Public Class UploadFile
     Inherits System.Web.UI.Page
