@@ -3,9 +3,9 @@ Imports Microsoft.Office.Core
 Imports OfficeHost
 Imports TorteTia_Addin
 
-' The add-in's jobs, run as a user runs them: the Office stand-in (stubs/OfficeHost) loads the
+' The add-in, used as a user uses it: the Office stand-in (stubs/OfficeHost) loads the
 ' add-in and the add-in's button on its bar is clicked. Needs a display (xvfb-run).
-' The send form's web service jobs run against the site, started the README way (AddinSite).
+' The send form's web service calls run against the site, started the README way (AddinSite).
 Public Class AddinTests
     Implements IDisposable, IClassFixture(Of AddinSite)
 
